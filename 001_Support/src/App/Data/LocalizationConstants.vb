@@ -1,0 +1,4 @@
+Namespace App.Data
+    Public Class LocalizationConstants
+    End Class
+End Namespace

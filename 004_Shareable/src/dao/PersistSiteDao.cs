@@ -1,0 +1,306 @@
+using System;
+using Shareable.domain;
+using System.Collections.Generic;
+using System.Data;
+
+
+using Shareable.dao;
+
+namespace Shareable.dao
+{
+    class PersistSiteDao : AbstractDao
+    {
+        private const String tableNameSafe = "tblsiteitem";
+
+        private const String siteTableNameSafe = "tblsite";
+
+        public PersistSiteDao(String connectionString, String connectionType)
+        {
+
+            initConnection(connectionString, connectionType);
+        }
+
+        static String escapeSqlText(String text)
+        {
+            return text == null ? text : text.Replace("'", "''");
+        }
+
+        Dictionary<String, object> valuesForSqlInsertSiteItem(SiteItem siteItem)
+        {
+            var values = new Dictionary<String, object>();
+            values.Add("`" + "id" + "`", siteItem.getId());
+            values.Add("`" + "siteId" + "`", siteItem.getSiteId());
+            values.Add("`" + "key" + "`", siteItem.getKey());
+            values.Add("`" + "text" + "`", siteItem.getText());
+            values.Add("`" + "dateCreation" + "`", siteItem.getDateCreation());
+            values.Add("`" + "dateModification" + "`", siteItem.getDateModification());
+            return values;
+
+        }
+
+        SiteItem dataRowToSiteItem(DataRow row)
+        {
+            var siteItem = new SiteItem();
+            siteItem.setId(Conversions.ToInteger(row["`" + "id" + "`"]));
+            siteItem.setSiteId(Conversions.ToInteger(row["`" + "siteId" + "`"]));
+            siteItem.setKey(Conversions.ToString(row["`" + "key" + "`"]));
+            siteItem.setText(Conversions.ToString(row["`" + "text" + "`"]));
+            siteItem.setDateCreation(Conversions.ToDate(row["`" + "dateCreation" + "`"]));
+            siteItem.setDateModification(Conversions.ToDate(row["`" + "dateModification" + "`"]));
+            return siteItem;
+
+        }
+        public SiteItem[] readSiteItems()
+        {
+            String sqlString = "select * from " + "`tblsiteitem`".Replace("`", "") + "";
+            SiteItem[] siteItems = readSiteItems(sqlString);
+
+            return siteItems;
+        }
+
+
+
+
+        private SiteItem[] readSiteItems(string sqlString)
+        {
+
+            DataRow[] rows = getRowsBySqlString(sqlString);
+            List<SiteItem> siteItems = new List<SiteItem>() { };
+            DataRow[] _RowCollection = rows;
+            int _Index = 0;
+            DataRow row;
+
+            while (_Index < _RowCollection.Length)
+            {
+                row = _RowCollection[_Index];
+                siteItems.Add(dataRowToSiteItem(row));
+                _Index += 1;
+
+            }
+            return siteItems.ToArray();
+        }
+
+
+        public void deleteSiteItem(int siteId, string key)
+        {
+            String query = "delete  from `tblsiteitem`" + " where " + "`siteId`" + " ='" + siteId.ToString() + "' and " + "`key`" + " ='" + escapeSqlText(key) + "'";
+            executeSQL(query);
+
+        }
+
+        public SiteItem readSiteItem(int siteId, string key)
+        {
+            String sqlString = "select * from " + "`tblsiteitem`".Replace("`", "") + " where " + "`siteId`" + " ='" + siteId.ToString() + "' and " + "`key`" + " ='" + escapeSqlText(key) + "'";
+            SiteItem[] SiteItems = readSiteItems(sqlString);
+             SiteItem SiteItem = null;
+            bool condition1 = SiteItems.Length == 1;
+            if (condition1)
+            {
+                SiteItem = SiteItems[0];
+            }
+            return SiteItem;
+        }
+        public SiteItem readSiteItem(int siteItemId)
+        {
+            String sqlString = "select * from " + "`tblsiteitem`".Replace("`", "") + " where " + "`id`" + " =" + siteItemId.ToString();
+            SiteItem[] SiteItems = readSiteItems(sqlString);
+             SiteItem SiteItem = null;
+            bool condition1 = SiteItems.Length == 1;
+            if (condition1)
+            {
+                SiteItem = SiteItems[0];
+            }
+            return SiteItem;
+        }
+
+        public SiteItem[] readSiteItems(int[] siteItemIds)
+        {
+            String ids = String.Join(",", Methods.convertToStringArray(siteItemIds));
+            String sqlString = "select * from " + "`tblsiteitem`".Replace("`", "") + " where " + "id" + " in (" +ids+ ")";
+            SiteItem[] SiteItems = readSiteItems(sqlString);
+            return SiteItems;
+        }
+
+        public SiteItem[] readSiteItemsBySiteIds(int[] siteIds)
+        {
+            String ids = String.Join(",", Methods.convertToStringArray(siteIds));
+            String sqlString = "select * from " + "`tblsiteitem`".Replace("`", "") + " where " + "siteId" + " in (" +ids+ ")";
+            SiteItem[] SiteItems = readSiteItems(sqlString);
+            return SiteItems;
+
+        }
+
+          public void deleteSiteItem(int  siteItemId)
+        {
+           String query ="delete  from `tblsiteitem`" +" where " + "`id`" + " =" + siteItemId.ToString();
+                executeSQL(query);
+
+        }
+
+          public void deleteSiteItems(int[]  siteItemIds)
+        {
+            string ids = String.Join(",", Methods.convertToStringArray(siteItemIds));
+            string sqlString = "delete  from " + "`tblsiteitem`".Replace("`", "") + " where " + "id" + " in (" +ids+ ")";
+            executeSQL(sqlString);
+        }
+
+        public void deleteSiteItems()
+        {
+           String query ="delete  from `tblsiteitem`";
+                executeSQL(query);
+
+        }
+
+        public void updateSiteItem(SiteItem siteItem)
+        {
+            String  sqlString = "where " + "`id`" + " =" + siteItem.getId().ToString();
+            updateSqlRecordBySqlString(sqlString, valuesForSqlInsertSiteItem(siteItem));
+        }
+
+        public int addSiteItem(SiteItem siteItem)
+        {
+            String query = "";
+
+            return addSQLRecord(query, valuesForSqlInsertSiteItem(siteItem));
+        }
+
+        public int[] addSiteItems(SiteItem[] siteItems)
+        {
+            List<Dictionary<String, object>> values = new List<Dictionary<String, object>>() { };
+            for (int i = 0, loopTo = siteItems.Length - 1; i <= loopTo; i++)
+            {
+                SiteItem siteItem = siteItems[i];
+                values.Add(valuesForSqlInsertSiteItem(siteItem));
+            }
+            String query = "";
+            addSQLRecords(query, values.ToArray());
+            int[] ids = new int[0];
+            return ids;
+
+        }
+        Dictionary<String, object> valuesForSqlInsertSite(Site site)
+        {
+            var values = new Dictionary<String, object>();
+            values.Add("`" + "id" + "`", site.getId());
+            values.Add("`" + "name" + "`", site.getName());
+            values.Add("`" + "dateCreation" + "`", site.getDateCreation());
+            values.Add("`" + "dateModification" + "`", site.getDateModification());
+            return values;
+
+        }
+
+        Site dataRowToSite(DataRow row)
+        {
+            var site = new Site();
+            site.setId(Conversions.ToInteger(row["`" + "id" + "`"]));
+            site.setName(Conversions.ToString(row["`" + "name" + "`"]));
+            site.setDateCreation(Conversions.ToDate(row["`" + "dateCreation" + "`"]));
+            site.setDateModification(Conversions.ToDate(row["`" + "dateModification" + "`"]));
+            return site;
+
+        }
+        public Site[] readSites()
+        {
+            String sqlString = "select * from " + "`tblsite`".Replace("`", "") + "";
+            Site[] sites = readSites(sqlString);
+
+            return sites;
+        }
+
+
+
+
+        private Site[] readSites(string sqlString)
+        {
+
+            DataRow[] rows = getRowsBySqlString(sqlString);
+            List<Site> sites = new List<Site>() { };
+            DataRow[] _RowCollection = rows;
+            int _Index = 0;
+            DataRow row;
+
+            while (_Index < _RowCollection.Length)
+            {
+                row = _RowCollection[_Index];
+                sites.Add(dataRowToSite(row));
+                _Index += 1;
+
+            }
+            return sites.ToArray();
+        }
+
+
+        public Site readSite(int siteId)
+        {
+            String sqlString = "select * from " + "`tblsite`".Replace("`", "") + " where " + "`id`" + " =" + siteId.ToString();
+            Site[] sites = readSites(sqlString);
+             Site site = null;
+            bool condition1 = sites.Length == 1;
+            if (condition1)
+            {
+                site = sites[0];
+            }
+            return site;
+        }
+
+        public Site[] readSites(int[] siteIds)
+        {
+            String ids = String.Join(",", Methods.convertToStringArray(siteIds));
+            String sqlString = "select * from " + "`tblsite`".Replace("`", "") + " where " + "id" + " in (" +ids+ ")";
+            Site[] sites = readSites(sqlString);
+            return sites;
+
+        }
+
+          public void deleteSite(int  siteId)
+        {
+           String query ="delete  from `tblsite`" +" where " + "`id`" + " =" + siteId.ToString();
+                executeSQL(query);
+
+        }
+
+          public void deleteSites(int[]  siteIds)
+        {
+            string ids = String.Join(",", Methods.convertToStringArray(siteIds));
+            string sqlString = "delete  from " + "`tblsite`".Replace("`", "") + " where " + "id" + " in (" +ids+ ")";
+            executeSQL(sqlString);
+        }
+
+        public void deleteSites()
+        {
+           String query ="delete  from `tblsite`";
+                executeSQL(query);
+
+        }
+
+        public void updateSite(Site site)
+        {
+            String  sqlString = "where " + "`id`" + " =" + site.getId().ToString();
+            updateSqlRecordBySqlString(sqlString, valuesForSqlInsertSite(site));
+        }
+
+        public int addSite(Site site)
+        {
+            String query = "";
+
+            return addSQLRecord(query, valuesForSqlInsertSite(site));
+        }
+
+        public int[] addSites(Site[] sites)
+        {
+            List<Dictionary<String, object>> values = new List<Dictionary<String, object>>() { };
+            for (int i = 0, loopTo = sites.Length - 1; i <= loopTo; i++)
+            {
+                Site site = sites[i];
+                values.Add(valuesForSqlInsertSite(site));
+            }
+            String query = "";
+            addSQLRecords(query, values.ToArray());
+            int[] ids = new int[0];
+            return ids;
+
+        }
+    }
+
+
+}

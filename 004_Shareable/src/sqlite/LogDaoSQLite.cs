@@ -1,0 +1,214 @@
+using System.Collections.Generic;
+using System;
+using System.Data;
+using System.Linq;
+using Shareable;
+using Shareable.dao;
+using Shareable.domain;
+
+namespace Shareable.sqlite
+{
+  internal class LogDaoSQLite : AbstractDao
+  {
+    private const string TableName = "app_log";
+    
+    private Dictionary<string, object> toDictionary(Log log)
+    {
+      return new Dictionary<string, object>
+      {
+        {nameof(Log.getId), log.getId()},
+        {nameof(log.getApplicationName), log.getApplicationName()},
+        {nameof(Log.getTitle), log.getTitle()},
+        {nameof(log.getDescription), log.getDescription()},
+        {nameof(log.getLogType), log.getLogType()},
+        {nameof(log.getUserAgent), log.getUserAgent()},
+        {nameof(log.getUserIp), log.getUserIp()},
+        {nameof(log.getUserHostname), log.getUserHostname()},
+        {nameof(log.getCreatedDate), log.getCreatedDate()},
+      };
+    }
+
+    private Log toLog(DataRow row)
+    {
+      Log log = new Log();
+      
+      log.setId(Convert.ToInt32(row[nameof(log.getId)]));
+      
+      log.setTitle(Convert.ToString(row[nameof(log.getTitle)]));
+      
+      log.setApplicationName(Convert.ToString(row[nameof(log.getApplicationName)]));
+      
+      log.setLogType(Convert.ToString(row[nameof(log.getLogType)]));
+      
+      log.setDescription(Convert.ToString(row[nameof(log.getDescription)]));
+
+      log.setUserHostname(Convert.ToString(row[nameof(log.getUserHostname)]));
+      
+      log.setUserIp(Convert.ToString(row[nameof(log.getUserIp)]));
+      
+      log.setUserAgent(Convert.ToString(row[nameof(log.getUserAgent)]));
+      
+      log.setCreatedDate(Convert.ToDateTime(row[nameof(log.getCreatedDate)]));
+
+      return log;
+    }
+
+    public Log[] getLogs()
+    {
+      var sqlString = "SELECT * FROM app_log";
+
+      return query(sqlString);
+    }
+
+    public Log getLog(int id)
+    {
+      var sqlString = "SELECT * FROM app_log WHERE id = " + id;
+
+      return queryOne(sqlString);
+    }
+    
+    public Log[] getLogs(int[] ids)
+    {
+      var idString = String.Join(",", Methods.convertToStringArray(ids));
+      
+      var sqlString = "SELECT * FROM app_log WHERE id IN (" + idString + ")";
+
+      return query(sqlString);
+    }
+    
+    public void removeLogs(int[] ids)
+    {
+      var idString = String.Join(",", Methods.convertToStringArray(ids));
+      
+      var sqlString = "DELETE FROM app_log WHERE id IN (" + idString + ")";
+
+      executeSQL(sqlString);
+    }
+
+    public Log[] getLogsByApplicationNames(string[] applicationNames)
+    {
+      var appNameString = String.Join(",", applicationNames.Select(name => "'" + (name ?? "").Replace("'", "''") + "'"));
+      
+      var sqlString = "SELECT * FROM app_log WHERE application_name IN (" + appNameString + ")";
+      
+      return query(sqlString);
+    }
+    
+    public void removeLogsByApplicationNames(string[] applicationNames)
+    {
+      var appNameString = String.Join(",", applicationNames.Select(name => "'" + (name ?? "").Replace("'", "''") + "'"));
+
+      var sqlString =
+        "DELETE FROM app_log WHERE application_name IN (" + appNameString + ")";
+      
+      executeSQL(sqlString);
+    }
+    
+    public Log[] getLogsByLogTypes(string[] logTypes)
+    {
+      var typeString = String.Join(",", logTypes.Select(type => "'" + (type ?? "").Replace("'", "''") + "'"));
+      
+      var sqlString = "SELECT * FROM app_log WHERE log_type IN (" + typeString + ")";
+      
+      return query(sqlString);
+    }
+    
+    public void removeLogsByLogTypes(string[] logTypes)
+    {
+      var typeString = String.Join(",", logTypes.Select(type => "'" + (type ?? "").Replace("'", "''") + "'"));
+
+      var sqlString =
+        "DELETE FROM app_log WHERE log_type IN (" + typeString + ")";
+      
+      executeSQL(sqlString);
+    }
+
+    private Log queryOne(string sqlString)
+    {
+      Log log = null;
+
+      var results = query(sqlString);
+      
+      if (results.Length == 1)
+      {
+        log = results[0];
+      } 
+      
+      return log;
+    }
+
+    private Log[] query(string sqlString)
+    {
+      var rows = getRowsBySqlString(sqlString);
+
+      var list = new List<Log>();
+
+      foreach (var row in rows)
+      {
+        list.Add(toLog(row));
+      }
+
+      var results = list.ToArray();
+      
+      return results;
+    }
+
+    public void removeAllLogs()
+    {
+      string sqlString = "DELETE FROM app_log";
+
+      executeSQL(sqlString);
+    }
+    
+    public void updateLog(Log log)
+    {
+      var sqlString = "UPDATE app_log WHERE id = " + log.getId();
+      
+      updateSqlRecordBySqlString(sqlString, this.toDictionary(log));
+    }
+
+    public int addLog(Log log)
+    {
+      return addSQLRecord("app_log", this.toDictionary(log));
+    }
+
+    public int[] addLogs(Log[] logs)
+    {
+      var list = new List<Dictionary<string, object>>();
+      
+      foreach (var log in logs)
+      {
+        list.Add(this.toDictionary(log));
+      }
+      
+      addSQLRecords("app_log", list.ToArray());
+      
+      return new int[0];
+    }
+
+    public Log[] searchLogs(string keywords)
+    {
+      var sqlString =
+        "SELECT * FROM app_log WHERE" +
+        " `id` LIKE '%searchString%' OR" +
+        " `name` LIKE '%searchString%' OR" +
+        " `application_name` LIKE '%searchString%' OR" +
+        " `log_type` LIKE '%searchString%' OR" +
+        " `description` LIKE '%searchString%' OR" +
+        " `user_hostname` LIKE '%searchString%' OR" +
+        " `user_ip` LIKE '%searchString%' OR" +
+        " `user_agent` LIKE '%searchString%' OR" +
+        " `created_date` LIKE '%searchString%'";
+      keywords = keywords.Replace("'", "''");
+      sqlString = sqlString.Replace("searchString", keywords);
+
+      var results = query(sqlString);
+
+      return results;
+    }
+    
+    public LogDaoSQLite(string connectionString, string connectionType) {
+      this.initConnection(connectionString, connectionType);
+    }
+  }
+}
