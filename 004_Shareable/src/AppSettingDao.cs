@@ -461,7 +461,7 @@ namespace Shareable
             ban.setUsername(Convert.ToString(row["username"]));
             ban.setIpAddress(Convert.ToString(row["ip_address"]));
             ban.setMessage(Convert.ToString(row["message"]));
-            ban.setExpiredDate(Methods.convertToLong(row["expired_date"]));
+            ban.setExpiredDate(new DateTime(Methods.convertToLong(row["expired_date"])));
 
             return ban;
         }

@@ -2,6 +2,7 @@ using System;
 using Shareable.domain;
 using System.Collections.Generic;
 using System.Data;
+using Microsoft.VisualBasic.CompilerServices;
 
 
 using Shareable.dao;
@@ -41,12 +42,12 @@ namespace Shareable.dao
         SiteItem dataRowToSiteItem(DataRow row)
         {
             var siteItem = new SiteItem();
-            siteItem.setId(Conversions.ToInteger(row["`" + "id" + "`"]));
-            siteItem.setSiteId(Conversions.ToInteger(row["`" + "siteId" + "`"]));
-            siteItem.setKey(Conversions.ToString(row["`" + "key" + "`"]));
-            siteItem.setText(Conversions.ToString(row["`" + "text" + "`"]));
-            siteItem.setDateCreation(Conversions.ToDate(row["`" + "dateCreation" + "`"]));
-            siteItem.setDateModification(Conversions.ToDate(row["`" + "dateModification" + "`"]));
+            siteItem.setId(Conversions.ToInteger(row["id"]));
+            siteItem.setSiteId(Conversions.ToInteger(row["siteId"]));
+            siteItem.setKey(Conversions.ToString(row["key"]));
+            siteItem.setText(Conversions.ToString(row["text"]));
+            siteItem.setDateCreation(Conversions.ToDate(row["dateCreation"]));
+            siteItem.setDateModification(Conversions.ToDate(row["dateModification"]));
             return siteItem;
 
         }
@@ -153,13 +154,13 @@ namespace Shareable.dao
 
         public void updateSiteItem(SiteItem siteItem)
         {
-            String  sqlString = "where " + "`id`" + " =" + siteItem.getId().ToString();
+            String  sqlString = "update " + tableNameSafe + " where " + "`id`" + " =" + siteItem.getId().ToString();
             updateSqlRecordBySqlString(sqlString, valuesForSqlInsertSiteItem(siteItem));
         }
 
         public int addSiteItem(SiteItem siteItem)
         {
-            String query = "";
+            String query = tableNameSafe;
 
             return addSQLRecord(query, valuesForSqlInsertSiteItem(siteItem));
         }
@@ -172,7 +173,7 @@ namespace Shareable.dao
                 SiteItem siteItem = siteItems[i];
                 values.Add(valuesForSqlInsertSiteItem(siteItem));
             }
-            String query = "";
+            String query = tableNameSafe;
             addSQLRecords(query, values.ToArray());
             int[] ids = new int[0];
             return ids;
@@ -192,10 +193,10 @@ namespace Shareable.dao
         Site dataRowToSite(DataRow row)
         {
             var site = new Site();
-            site.setId(Conversions.ToInteger(row["`" + "id" + "`"]));
-            site.setName(Conversions.ToString(row["`" + "name" + "`"]));
-            site.setDateCreation(Conversions.ToDate(row["`" + "dateCreation" + "`"]));
-            site.setDateModification(Conversions.ToDate(row["`" + "dateModification" + "`"]));
+            site.setId(Conversions.ToInteger(row["id"]));
+            site.setName(Conversions.ToString(row["name"]));
+            site.setDateCreation(Conversions.ToDate(row["dateCreation"]));
+            site.setDateModification(Conversions.ToDate(row["dateModification"]));
             return site;
 
         }
@@ -275,13 +276,13 @@ namespace Shareable.dao
 
         public void updateSite(Site site)
         {
-            String  sqlString = "where " + "`id`" + " =" + site.getId().ToString();
+            String  sqlString = "update " + siteTableNameSafe + " where " + "`id`" + " =" + site.getId().ToString();
             updateSqlRecordBySqlString(sqlString, valuesForSqlInsertSite(site));
         }
 
         public int addSite(Site site)
         {
-            String query = "";
+            String query = siteTableNameSafe;
 
             return addSQLRecord(query, valuesForSqlInsertSite(site));
         }
@@ -294,7 +295,7 @@ namespace Shareable.dao
                 Site site = sites[i];
                 values.Add(valuesForSqlInsertSite(site));
             }
-            String query = "";
+            String query = siteTableNameSafe;
             addSQLRecords(query, values.ToArray());
             int[] ids = new int[0];
             return ids;

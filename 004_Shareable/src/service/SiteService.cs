@@ -12,7 +12,7 @@ namespace Shareable.service {
     /// Business logic for Site
     /// </summary>
     public class SiteService {
-        private SiteDAO dao;
+        private PersistSiteDao dao;
 
         // key = siteId, value = dictionary
         private Dictionary<int, Dictionary<string, string>> siteDictionary;
@@ -24,14 +24,14 @@ namespace Shareable.service {
         /// Constructor
         /// </summary>
         public SiteService(string connectionString, string connectionType) {
-            this.dao = new SiteDAO(connectionString, connectionType);
+            this.dao = new PersistSiteDao(connectionString, connectionType);
             this.siteDictionary = new Dictionary<int, Dictionary<string, string>>();
         }
 
         #region Site Item
         public SiteItem saveSiteItem(SiteItem siteItem, bool saveAsNew) {
             if (saveAsNew) {
-                siteItem.setId(this.dao.createSiteItem(siteItem));
+                siteItem.setId(this.dao.addSiteItem(siteItem));
             } else {
                 this.dao.updateSiteItem(siteItem);
             }
@@ -39,11 +39,11 @@ namespace Shareable.service {
         }
 
         public SiteItem getSiteItem(int siteItemId) {
-            return this.dao.getSiteItem(siteItemId);
+            return this.dao.readSiteItem(siteItemId);
         }
 
         public SiteItem[] getSiteItemsBySiteId(int siteId) {
-            return this.dao.getSiteItemsBySiteId(new int[] { siteId });
+            return this.dao.readSiteItemsBySiteIds(new int[] { siteId });
         }
 
         public bool copySiteItems(int oldSiteId, int newSiteId, bool overwriteData) {
@@ -85,11 +85,11 @@ namespace Shareable.service {
         }
         
         public void deleteSiteItemBySiteIdAndKey(int siteId, string key) {
-            this.dao.deleteSiteItemBySiteIdAndKey(siteId, key);
+            this.dao.deleteSiteItem(siteId, key);
         }
 
         public SiteItem getSiteItemBySiteIdAndKey(int siteId, string key) {
-            return this.dao.getSiteItemBySiteIdAndKey(siteId, key);
+            return this.dao.readSiteItem(siteId, key);
         }
 
         public string getTextBySiteIdAndKey(int siteId, string key) {
@@ -156,11 +156,11 @@ namespace Shareable.service {
         }
 
         private int saveSiteAsNew(Site site) {
-            return this.dao.createSite(site);
+            return this.dao.addSite(site);
         }
 
         private int[] saveSiteAsNew(Site[] sites) {
-            return this.dao.createSites(sites);
+            return this.dao.addSites(sites);
         }
 
         private void saveSiteAsUpdate(Site site) {
@@ -168,7 +168,7 @@ namespace Shareable.service {
         }
 
         public void deleteAllSites() {
-            this.dao.deleteAllSites();
+            this.dao.deleteSites();
         }
 
         public void deleteSite(int siteId) {
@@ -180,15 +180,15 @@ namespace Shareable.service {
         }
 
         public Site getSite(int siteId) {
-            return this.dao.getSite(siteId);
+            return this.dao.readSite(siteId);
         }
 
         public Site[] getSites(int[] siteIds) {
-            return this.dao.getSites(siteIds);
+            return this.dao.readSites(siteIds);
         }
 
         public Site[] getAllSites() {
-            return this.dao.getAllSites();
+            return this.dao.readSites();
         }
         #endregion Site
 
@@ -282,7 +282,7 @@ namespace Shareable.service {
                     this.siteDictionary.Remove(siteId);
                 }
 
-                var siteItems = this.dao.getSiteItemsBySiteId(siteIds);
+                var siteItems = this.dao.readSiteItemsBySiteIds(siteIds);
 
                 var tmpDict = new Dictionary<int, Dictionary<string, string>>();
                 Dictionary<string, string> map = null;

@@ -16,15 +16,15 @@ namespace Shareable.sqlite
     {
       return new Dictionary<string, object>
       {
-        {nameof(Log.getId), log.getId()},
-        {nameof(log.getApplicationName), log.getApplicationName()},
-        {nameof(Log.getTitle), log.getTitle()},
-        {nameof(log.getDescription), log.getDescription()},
-        {nameof(log.getLogType), log.getLogType()},
-        {nameof(log.getUserAgent), log.getUserAgent()},
-        {nameof(log.getUserIp), log.getUserIp()},
-        {nameof(log.getUserHostname), log.getUserHostname()},
-        {nameof(log.getCreatedDate), log.getCreatedDate()},
+        {"id", log.getId()},
+        {"application_name", log.getApplicationName()},
+        {"name", log.getTitle()},
+        {"description", log.getDescription()},
+        {"log_type", log.getLogType()},
+        {"user_agent", log.getUserAgent()},
+        {"user_ip", log.getUserIp()},
+        {"user_hostname", log.getUserHostname()},
+        {"created_date", log.getCreatedDate()},
       };
     }
 
@@ -32,23 +32,23 @@ namespace Shareable.sqlite
     {
       Log log = new Log();
       
-      log.setId(Convert.ToInt32(row[nameof(log.getId)]));
+      log.setId(Convert.ToInt32(row["id"]));
       
-      log.setTitle(Convert.ToString(row[nameof(log.getTitle)]));
+      log.setTitle(Convert.ToString(row["name"]));
       
-      log.setApplicationName(Convert.ToString(row[nameof(log.getApplicationName)]));
+      log.setApplicationName(Convert.ToString(row["application_name"]));
       
-      log.setLogType(Convert.ToString(row[nameof(log.getLogType)]));
+      log.setLogType(Convert.ToString(row["log_type"]));
       
-      log.setDescription(Convert.ToString(row[nameof(log.getDescription)]));
+      log.setDescription(Convert.ToString(row["description"]));
 
-      log.setUserHostname(Convert.ToString(row[nameof(log.getUserHostname)]));
+      log.setUserHostname(Convert.ToString(row["user_hostname"]));
       
-      log.setUserIp(Convert.ToString(row[nameof(log.getUserIp)]));
+      log.setUserIp(Convert.ToString(row["user_ip"]));
       
-      log.setUserAgent(Convert.ToString(row[nameof(log.getUserAgent)]));
+      log.setUserAgent(Convert.ToString(row["user_agent"]));
       
-      log.setCreatedDate(Convert.ToDateTime(row[nameof(log.getCreatedDate)]));
+      log.setCreatedDate(Convert.ToDateTime(row["created_date"]));
 
       return log;
     }
