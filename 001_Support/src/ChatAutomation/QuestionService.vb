@@ -8,7 +8,7 @@ Namespace ChatAutomation
         Private questionDAO As QuizRepository
 
         Public Sub New()
-            Me.questionDAO = New QuizRepository(EMPTY_STRING)
+            Me.questionDAO = New QuizRepository()
         End Sub
 
         Public Function GetQuestions(ByVal questionType As String) As List(Of Question)

@@ -11,7 +11,7 @@ Namespace ChatAutomation
 		Private Const SCORE_COL As Integer = 3
 		
 		Public Sub New(Optional connectionString As String = "DataConnectionString")
-			database = New UserRepository("")
+			database = New UserRepository(connectionString)
 		End Sub
 		
 		Public Function GetUserNames() As List(Of String)

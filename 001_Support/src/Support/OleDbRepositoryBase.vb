@@ -1,4 +1,5 @@
 Imports System.Data.OleDb
+Imports System.Text.RegularExpressions
 
 Namespace Support
     Public MustInherit Class OleDbRepositoryBase
@@ -39,6 +40,7 @@ Namespace Support
         ''' Insert a new row and return its id
         ''' </summary>
         Protected Function InsertRow(sqlString As String, hashTable As Hashtable) As Integer
+            If sqlString.TrimStart().StartsWith("INSERT", StringComparison.OrdinalIgnoreCase) Then Return ExecuteWithValues(sqlString, hashTable, True)
             Dim ds As New DataSet()
             Dim row As DataRow
             Dim builder As OleDbCommandBuilder
@@ -72,6 +74,10 @@ Namespace Support
         ''' Update the first row of the query
         ''' </summary>
         Protected Sub UpdateFirstRow(sqlString As String, hashTable As Hashtable)
+            If sqlString.TrimStart().StartsWith("UPDATE", StringComparison.OrdinalIgnoreCase) Then
+                If ExecuteWithValues(sqlString, hashTable) < 1 Then Throw New Exception()
+                Return
+            End If
             Dim ds As New DataSet()
             Dim row As DataRow
             Dim builder As OleDbCommandBuilder
@@ -128,6 +134,42 @@ Namespace Support
             adapter.UpdateCommand.ExecuteNonQuery()
             Connection2.Close()
         End Sub
+
+        ''' <summary>
+        ''' Execute a statement whose @names take the values of the same keys; return the count of rows
+        ''' it changed, or the id of the row it inserted
+        ''' </summary>
+        Protected Function ExecuteWithValues(sqlString As String, values As Hashtable, Optional returnNewId As Boolean = False) As Integer
+            Dim command As OleDbCommand = NewCommand(sqlString, values)
+            Connection2.Open()
+            Try
+                Dim count As Integer = command.ExecuteNonQuery()
+                If returnNewId Then count = CInt(New OleDbCommand("SELECT @@IDENTITY", Connection2).ExecuteScalar())
+                Return count
+            Finally
+                Connection2.Close()
+            End Try
+        End Function
+
+        ''' <summary>
+        ''' Get the data set of a query whose @names take the values of the same keys
+        ''' </summary>
+        Protected Function GetDataSet(sqlString As String, values As Hashtable) As DataSet
+            Dim adapter As New OleDbDataAdapter()
+            Dim ds As New DataSet()
+            adapter.SelectCommand = NewCommand(sqlString, values)
+            adapter.Fill(ds)
+            Return ds
+        End Function
+
+        ' OLE DB binds parameters by position: they are added in the order their names appear
+        Private Function NewCommand(sqlString As String, values As Hashtable) As OleDbCommand
+            Dim command As New OleDbCommand(sqlString, Connection2)
+            For Each name As Match In Regex.Matches(sqlString, "@\w+")
+                command.Parameters.AddWithValue(name.Value, If(values(name.Value.Substring(1)), DBNull.Value))
+            Next
+            Return command
+        End Function
 
         ''' <summary>
         ''' Check column name in table

@@ -14,6 +14,7 @@ Public Enum ConnectionState
     Disconnected
     Failed
     Closed
+    InRoom
 End Enum
 
 ''' <summary>

@@ -154,7 +154,7 @@ Namespace App.Data
             Dim data As System.Collections.Hashtable = New System.Collections.Hashtable
             data.Add(StringDecryptor.Decrypt("Name"), category.getName())
             data.Add(StringDecryptor.Decrypt("Description"), category.getDescription())
-            Dim sqlString As String = StringDecryptor.Decrypt("ID ='") + category.getId().ToString()
+            Dim sqlString As String = "SELECT * FROM Categories WHERE " + StringDecryptor.Decrypt("ID = ") + category.getId().ToString()
             data.Add(StringDecryptor.Decrypt("Rank"), category.getRank())
             data.Add(StringDecryptor.Decrypt("CreationDate"), category.getCreationDate())
             MyBase.UpdateFirstRow(sqlString, data)
@@ -275,11 +275,11 @@ Namespace App.Data
                 End If
                 data.Add(StringDecryptor.Decrypt(""), posting.GetKey())
             End If
-            Me.UpdateFirstRow(StringDecryptor.Decrypt("ID = ") + posting.GetId().ToString(), data)
+            Me.UpdateFirstRow("SELECT * FROM Postings WHERE " + StringDecryptor.Decrypt("ID = ") + posting.GetId().ToString(), data)
         End Sub
 
         Public Function IsKeyTaken(key As String, idIgnore As Integer) As Boolean
-            Dim sqlString As String = StringDecryptor.Decrypt("SELECT * FROM Postings WHERE [Name] = '") + EscapeSqlText(key) + StringDecryptor.Decrypt("' AND ID <> ") + idIgnore.ToString() + StringDecryptor.Decrypt("'")
+            Dim sqlString As String = StringDecryptor.Decrypt("SELECT * FROM Postings WHERE [Name] = '") + EscapeSqlText(key) + StringDecryptor.Decrypt("' AND ID <> ") + idIgnore.ToString()
             Dim drs As System.Data.DataRowCollection = MyBase.GetRows(sqlString)
             Dim exists As Boolean = If((drs.Count > 0), True, False)
             If exists Then

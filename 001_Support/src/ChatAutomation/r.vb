@@ -1,0 +1,7 @@
+Namespace ChatAutomation
+''' <summary>
+''' The type of ChatSession's counter field; no member of it is used.
+''' </summary>
+Public Class r
+End Class
+End Namespace
