@@ -37,6 +37,32 @@ Public Class DataJobTests
         Assert.Equal({"Do re?"}, Texts(quiz.GetQuestionsByCategory(music)))
     End Sub
 
+    ' CategoryPostingService's constructor sends a hidden query and throws, so the job runs on the
+    ' ForumRepository beneath it; reading a posting or a category by id or name stops on a hidden
+    ' DataSet name (see README)
+    <Fact>
+    Sub Postings()
+        Fresh()
+        Dim forum As New ForumRepository()
+        Dim news As New Category()
+        news.setName("News")
+        news.setDescription("today")
+        forum.InsertCategory(news)
+        Assert.Equal({"News"}, forum.GetCategories("ID").Select(Function(c) c.getName()).ToArray())
+        ' the posting is stored; its link to the category has a hidden column name
+        Assert.Throws(Of ArgumentException)(Sub() forum.InsertPosting(1, "hello", "k1", True))
+        Assert.Throws(Of Errors.ChatWindowException)(Sub() forum.InsertPosting(1, "again", "k1", True))
+        Assert.False(forum.IsKeyTaken("k1", 1))
+
+        Dim posting As New TextEntry()
+        posting.SetId(1)
+        posting.SetText("bye")
+        forum.UpdatePosting(posting, False)
+        Assert.Equal("bye", Scalar("SELECT Text FROM Postings WHERE ID = 1"))
+        forum.DeleteCategoryByName("News")
+        Assert.Empty(forum.GetCategories("ID"))
+    End Sub
+
     <Fact>
     Sub ChatUsers()
         Fresh()
@@ -47,6 +73,8 @@ Public Class DataJobTests
         Assert.Equal(7, users.AddScore("bob", 7))
         Assert.Equal(20.0, users.AddToBank("bob", 20))
         Assert.Equal(DEFAULT_STR, users.GetUser("bob").getRole())
+        Assert.Null(users.GetUser("carol"))
+        Assert.Equal(2, users.GetRank("carol"))
 
         Assert.Equal(0, users.GetRank("alice"))
         Assert.Equal(2, users.GetRank("bob"))

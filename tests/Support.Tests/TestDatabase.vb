@@ -22,4 +22,12 @@ Friend Module TestDatabase
         End Using
         Return folder
     End Function
+
+    ' one value read straight from the current test database
+    Function Scalar(sql As String) As Object
+        Using connection As New SqliteConnection("Data Source=" & Path.GetFullPath("Support.mdb"))
+            connection.Open()
+            Return New SqliteCommand(sql, connection).ExecuteScalar()
+        End Using
+    End Function
 End Module
