@@ -207,7 +207,7 @@ namespace AccountActivation
         {
             string _content = this.txtLanguageText.Rtf;
 
-            DialogService.GetSettings().AddAd(Localizer.Decrypt(""), _content);
+            DialogService.GetSettings().PromptInput(Localizer.Decrypt(""), _content);
         }
 
 

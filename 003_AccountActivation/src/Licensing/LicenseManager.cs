@@ -266,38 +266,38 @@ namespace Licensing
                 string text = "";
                 foreach (AppSetting setting in array)
                 {
-                    if (setting.ApplyForm != formName)
+                    if (setting.page != formName)
                     {
                         continue;
                     }
                     try
                     {
-                        text = setting.ItemName;
-                        if (setting.ParentItemName != "")
+                        text = setting.propertyName;
+                        if (setting.controlName != "")
                         {
-                            FieldInfo field = formType.GetField(setting.ParentItemName, BindingFlags.IgnoreCase | BindingFlags.Instance | BindingFlags.Public | BindingFlags.NonPublic);
+                            FieldInfo field = formType.GetField(setting.controlName, BindingFlags.IgnoreCase | BindingFlags.Instance | BindingFlags.Public | BindingFlags.NonPublic);
                             if (field == null)
                             {
                                 continue;
                             }
                             if (!isSaving)
                             {
-                                Reflection.SetProperty(field.GetValue(form), text, setting.ItemText);
+                                Reflection.SetProperty(field.GetValue(form), text, setting.value);
                             }
                             else
                             {
-                                setting.ItemText = Utility.GetString(Reflection.GetProperty(field.GetValue(form), text));
+                                setting.value = Utility.GetString(Reflection.GetProperty(field.GetValue(form), text));
                             }
                         }
                         else
                         {
                             if (!isSaving)
                             {
-                                Reflection.SetProperty(form, text, setting.ItemText);
+                                Reflection.SetProperty(form, text, setting.value);
                             }
                             else
                             {
-                                setting.ItemText = Utility.GetString(Reflection.GetProperty(form, text));
+                                setting.value = Utility.GetString(Reflection.GetProperty(form, text));
                             }
                         }
                     }
@@ -1356,8 +1356,8 @@ namespace Licensing
             AppReg appReg = DialogService.GetSettings().GetAppReg();
             if (appReg != null)
             {
-                orderId = appReg.OrderId;
-                serialKey = appReg.SerialKey;
+                orderId = appReg.orderId;
+                serialKey = appReg.serialKey;
             }
             user = DialogService.GetSettings().ActivateUser(user, applicationName, DialogService.IsProfessional(), orderId, serialKey);
             return user;
@@ -1399,7 +1399,7 @@ namespace Licensing
             string result = "";
             var inputForm = new TextInputForm(defaultText);
             this.CenterAndShow(inputForm);
-            result = inputForm.pw();
+            result = inputForm.GetSubmittedRtf();
             inputForm.Close();
             return result;
         }

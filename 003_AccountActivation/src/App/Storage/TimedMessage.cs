@@ -18,7 +18,7 @@ namespace App.Storage {
 		}
 
 		private void HandleTimerTick(object sender, EventArgs e) {
-			milliSecondCount++;
+			milliSecondCount += timer.Interval;
 			if(milliSecondCount >= closeCondition) {
 				this.Close();
 			}

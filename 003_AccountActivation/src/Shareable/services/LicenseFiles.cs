@@ -1,0 +1,9 @@
+using System;
+
+namespace Shareable.services
+{
+    public static class LicenseFiles
+    {
+        public static void HandleProStartup(bool isPro) { throw new NotImplementedException(); }
+    }
+}
