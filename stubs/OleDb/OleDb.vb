@@ -178,11 +178,10 @@ Namespace System.Data.OleDb
         Private ReadOnly Inner As SqliteCommandBuilder
 
         ''' <summary>
-        ''' Writes the adapter's INSERT, UPDATE and DELETE commands from its SELECT; rows are found by their key.
+        ''' Writes the adapter's INSERT, UPDATE and DELETE commands from its SELECT.
         ''' </summary>
         Public Sub New(adapter As OleDbDataAdapter)
             Inner = New SqliteCommandBuilder(adapter.Prepared())
-            Inner.ConflictOption = ConflictOption.OverwriteChanges
         End Sub
     End Class
 
