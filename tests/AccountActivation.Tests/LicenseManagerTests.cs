@@ -97,6 +97,8 @@ namespace AccountActivation.Tests
             string rtf = lm.PromptText("");
             Assert.Equal(shown, rtf);
             Assert.Equal("as Việt nam", typed);
+            Ui.When("TextInputForm", f => Ui.Field<Button>(f, "btnClose").PerformClick());
+            Assert.Null(lm.PromptText(""));
         }
 
         class SettingsForm : Form

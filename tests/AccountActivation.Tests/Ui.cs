@@ -19,7 +19,8 @@ namespace AccountActivation.Tests
                 Form form = Application.OpenForms.Cast<Form>().FirstOrDefault(f => f.Visible && f.GetType().Name == formType);
                 if (form == null) return;
                 timer.Dispose();
-                act(form);
+                try { act(form); }
+                catch { form.Close(); throw; } // a failed step closes the dialog instead of leaving the test waiting
             };
             timer.Start();
         }
