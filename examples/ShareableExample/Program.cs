@@ -15,7 +15,7 @@ class Program
         using (var connection = new SqliteConnection(connectionString))
         {
             connection.Open();
-            new SqliteCommand(File.ReadAllText(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "schema.sql")), connection).ExecuteNonQuery();
+            new SqliteCommand(File.ReadAllText(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Shareable.schema.sql")), connection).ExecuteNonQuery();
         }
 
         var service = new SiteService(connectionString, "sqlite");

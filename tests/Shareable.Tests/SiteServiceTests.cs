@@ -16,7 +16,7 @@ namespace Shareable.Tests
             using (var connection = new SqliteConnection(connectionString))
             {
                 connection.Open();
-                new SqliteCommand(File.ReadAllText(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "schema.sql")), connection).ExecuteNonQuery();
+                new SqliteCommand(File.ReadAllText(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Shareable.schema.sql")), connection).ExecuteNonQuery();
             }
             return new SiteService(connectionString, "sqlite");
         }
