@@ -4,10 +4,15 @@ using System.Diagnostics;
 using System.IO;
 using System.Linq;
 using System.Windows.Forms;
+using App.Storage;
 using Licensing;
 using Microsoft.Win32;
+using Mono.Data.Sqlite;
+using Renvevik.Domain;
+using Renvevik.Membership.domain;
 using Shareable.domain;
 using Shareable.utils;
+using Stubs;
 using Xunit;
 
 [assembly: CollectionBehavior(DisableTestParallelization = true)]
@@ -17,11 +22,13 @@ namespace AccountActivation.Tests
     public class LicenseManagerTests : IDisposable
     {
         static readonly string Db = "AccountActivationTests" + Process.GetCurrentProcess().Id;
+        static readonly ServiceServer Server = new ServiceServer();
         readonly LicenseManager lm;
         readonly Form parent = new Form { Width = 400, Height = 300 };
 
         public LicenseManagerTests()
         {
+            DialogService.SiteUrl = Server.Url;
             lm = new LicenseManager(true, false, Db);
             lm.SetSuppressErrors(true);
             parent.Show();
@@ -31,6 +38,24 @@ namespace AccountActivation.Tests
         {
             parent.Dispose();
             Directory.Delete(Utilities.GetPubFolder(Db), true);
+            Directory.Delete(Utilities.GetPubFolder(Db + "x"), true);
+        }
+
+        static string Log()
+        {
+            using (var connection = new SqliteConnection("Data Source=" + Utilities.GetPubFolder(Db) + "data.db"))
+            using (var command = new SqliteCommand("select group_concat(description) from app_log", connection))
+            {
+                connection.Open();
+                return Convert.ToString(command.ExecuteScalar());
+            }
+        }
+
+        static void Fill(Form form, params string[] fieldsAndValues)
+        {
+            for (int i = 0; i < fieldsAndValues.Length; i += 2)
+                Ui.Find<TextBox>(form, t => t.Name == fieldsAndValues[i]).Text = fieldsAndValues[i + 1];
+            Ui.Click(form, "OK");
         }
 
         [Fact]
@@ -190,16 +215,98 @@ namespace AccountActivation.Tests
         [Fact]
         public void ThreadExceptionsAreLoggedAndShownUnlessSuppressed()
         {
-            string log = Utilities.GetPubFolder(Db) + "log.txt";
             var quiet = Run("quiet");
             Assert.True(quiet.Item1 == 0, quiet.Item2);
             Assert.DoesNotContain("shown", quiet.Item2);
-            Assert.Contains("quiet crash", File.ReadAllText(log));
+            Assert.Contains("quiet crash", Log());
 
             var loud = Run("loud");
             Assert.NotEqual(0, loud.Item1);
             Assert.Contains("shown", loud.Item2);
-            Assert.Contains("loud crash", File.ReadAllText(log));
+            Assert.Contains("loud crash", Log());
+        }
+
+        [Fact]
+        public void TrialStartsForANonProfessionalBuildWithFreeMinutesOnly()
+        {
+            Assert.Equal("False True", Run("trial").Item2.Trim());
+        }
+
+        [Fact]
+        public void LicenceCheckEndsTheRunsItRefuses()
+        {
+            // Time left, not professional: the run goes on; the version is recorded and is the same the next time.
+            lm.CheckLicense(parent, DateTime.Now.AddDays(30), out bool same, out string[] regInfo);
+            Assert.False(same);
+            Assert.True(parent.Visible);
+            lm.CheckLicense(parent, DateTime.Now.AddDays(30), out same, out regInfo);
+            Assert.True(same);
+            // Professional, nothing stored: the registration is asked for, the licence server refuses it, the run ends.
+            var pro = Run("pro");
+            Assert.Contains("asked", pro.Item2);
+            Assert.Contains("license.checkRegistration refused", pro.Item2);
+            Assert.Contains("open forms: 0", pro.Item2);
+            // Not professional, a day or less left: the registration is reset, the run ends.
+            var expiring = Run("expiring");
+            Assert.Contains("stored: True", expiring.Item2);
+            Assert.Contains("stored: False", expiring.Item2);
+            Assert.Contains("open forms: 0", expiring.Item2);
+        }
+
+        [Fact]
+        public void RegistrationIsStoredAndCheckedWithTheLicenceServer()
+        {
+            Ui.When("FieldForm", f => Fill(f, "orderId", "A-1", "serialKey", "KEY-1"));
+            Assert.Equal("KEY-1", lm.LoadRegistrationData(true, Db)["serialKey"]);
+            string[] regInfo = null;
+            lm.LoadRegistration(ref regInfo);
+            Assert.Equal(new[] { "A-1", "KEY-1" }, regInfo);
+            Assert.False(lm.TryLoadRegInfo(out regInfo));
+            AppReg appReg = lm.GetAppReg();
+            Assert.Equal("A-1", appReg.orderId);
+            Assert.Equal("error", appReg.code);
+            Assert.Contains("refused", appReg.message);
+
+            lm.SetDbName(Db + "x");
+            Assert.Equal("", lm.GetRegistrationKey());
+            lm.ClearDbName(Db + "x");
+            Assert.Equal("KEY-1", lm.GetRegistrationKey());
+            lm.SetStoredDbName(Db + "x");
+            Assert.Null(new AppDataContext().GetAppReg());
+            lm.ClearDbName(Db + "x");
+            Assert.Equal("KEY-1", new AppDataContext().GetRegistrationKey());
+        }
+
+        [Fact]
+        public void ServiceCallsGiveTheirDefaultAndLogTheServersMessage()
+        {
+            Assert.Equal(7, lm.CallService("reports", "count", new object[] { "x", 2 }, 5, 7));
+            Assert.Contains("No service reports.count on this server.", Log());
+            Assert.False(lm.CheckForNewVersion("App", Db, out string newVersion));
+            Assert.Equal("", newVersion);
+            Assert.Contains("No service version.getLatestVersion", Log());
+            Assert.Equal("", lm.FetchFromServer("news"));
+            Assert.Contains("500", Log());
+        }
+
+        [Fact]
+        public void AccountScreensAreRefusedByTheServer()
+        {
+            string said = null;
+            Ui.When("LoginForm", f => { Fill(f, "username", "lan", "password", "pw"); said = Ui.Field<Label>(f, "lblMessage").Text; Ui.Click(f, "Cancel"); });
+            Assert.Null(lm.ShowRegistrationDialog(parent));
+            Assert.StartsWith("membership.login refused", said);
+
+            Ui.When("ActivationForm3", f => { Fill(f, "serialKey", "KEY-2"); said = Ui.Field<Label>(f, "lblMessage").Text; Ui.Click(f, "Cancel"); });
+            Assert.Null(lm.LoginUser(new User { username = "lan" }, "App"));
+            Assert.StartsWith("license.activate refused", said);
+
+            Ui.When("UnregisterForm", f => Ui.Click(f, "Yes"));
+            Assert.True(lm.RunLoginDialog());
+
+            lm.ShowUpdateForm("App", Db, false, true);
+            Ui.When("UpdateCheckForm", f => { Assert.True(Ui.WaitFor(() => Ui.Field<Label>(f, "lblMessage").Text == "This is the latest version.", 5000)); f.Close(); });
+            lm.ShowUpdateForm("App", Db, false);
         }
 
         static Tuple<int, string> Run(string mode)
@@ -219,23 +326,54 @@ namespace AccountActivation.Tests
         }
 
         /// <summary>
-        /// The crash test's child process: an exception thrown while a window paints; shown, the error dialog gets its OK pressed.
+        /// The child process of the tests whose run may end: a crash thrown while a window paints (a shown error dialog
+        /// gets its OK pressed), the trial start, or a licence check when the window is shown.
         /// </summary>
         public static int Main(string[] args)
         {
-            var manager = new LicenseManager(true, false, args[0]);
-            manager.SetSuppressErrors(args[1] == "quiet");
-            Ui.When("MessageDialog", f => { Console.WriteLine("shown"); Console.Out.Flush(); Ui.Click(f, "OK"); });
-            var form = new Form();
-            form.Paint += (s, e) =>
+            string db = args[0], mode = args[1];
+            using (var server = new ServiceServer())
             {
-                if (form.Tag != null) return;
-                form.Tag = "thrown";
-                form.BeginInvoke(new Action(form.Close));
-                throw new InvalidOperationException(args[1] + " crash");
-            };
-            Application.Run(form);
+                DialogService.SiteUrl = server.Url;
+                if (mode == "trial")
+                {
+                    Console.WriteLine(new LicenseManager(true, true, db, 1, 2).IsRegistered() + " " + new LicenseManager(true, false, db, 1, 2).IsRegistered());
+                    return 0;
+                }
+                var manager = new LicenseManager(true, mode == "pro", db);
+                manager.SetSuppressErrors(mode != "loud");
+                var form = new Form();
+                if (mode == "quiet" || mode == "loud")
+                {
+                    Ui.When("MessageDialog", f => { Console.WriteLine("shown"); Console.Out.Flush(); Ui.Click(f, "OK"); });
+                    form.Paint += (s, e) =>
+                    {
+                        if (form.Tag != null) return;
+                        form.Tag = "thrown";
+                        form.BeginInvoke(new Action(form.Close));
+                        throw new InvalidOperationException(mode + " crash");
+                    };
+                }
+                else
+                    form.Shown += (s, e) => CheckInChild(manager, form, db, mode == "pro");
+                Application.Run(form);
+            }
             return 0;
+        }
+
+        static void CheckInChild(LicenseManager manager, Form form, string db, bool isPro)
+        {
+            Ui.When("FieldForm", f => { Console.WriteLine("asked"); Fill(f, "orderId", "A-1", "serialKey", "KEY-1"); });
+            if (!isPro)
+            {
+                manager.LoadRegistrationData(false, db);
+                Console.WriteLine("stored: " + (manager.GetRegistrationKey() != ""));
+                Ui.When("MessageDialog", f => f.Close());
+            }
+            manager.CheckLicense(form, DateTime.Now.AddDays(isPro ? 30 : 0.5), out bool same, out string[] regInfo);
+            Console.WriteLine("stored: " + (manager.GetRegistrationKey() != "") + ", " + manager.GetAppReg()?.message);
+            Console.WriteLine("open forms: " + Application.OpenForms.Count);
+            if (!form.IsDisposed) form.Close();
         }
 
         [Fact]

@@ -1,7 +1,14 @@
 using System;
+using System.Collections.Generic;
 using System.Drawing;
+using System.Linq;
+using System.Net;
 using System.Windows.Forms;
 using App.Storage;
+using Renvevik.Membership.domain;
+using Shareable.domain;
+using Shareable.services.ws;
+using Shareable.utils;
 
 namespace AccountActivation
 {
@@ -36,7 +43,7 @@ namespace AccountActivation
             this.Controls.Add(this.pnlButtons);
         }
 
-        protected string Pressed { get; private set; }
+        protected string Pressed { get; set; }
 
         private void OnButtonClick(object sender, EventArgs e)
         {
@@ -55,14 +62,143 @@ namespace AccountActivation
         public MainForm() : base(Application.ProductName) { }
     }
 
-    public class ActivationForm3 : SimpleForm
+    /// <summary>
+    /// A dialog of named text fields. OK hands them to Submit, which closes it when it succeeds, or gives the message
+    /// to show while it stays open.
+    /// </summary>
+    public class FieldForm : SimpleForm
     {
-        public ActivationForm3() : base("Activate " + Application.ProductName) { }
+        private readonly TableLayoutPanel table = new TableLayoutPanel();
+
+        public FieldForm(string message, string[] fields, string[] values, params string[] buttons) : base(message, buttons)
+        {
+            this.lblMessage.Dock = DockStyle.Top;
+            this.lblMessage.Height = 50;
+            this.table.Dock = DockStyle.Fill;
+            this.table.ColumnCount = 2;
+            for (int i = 0; i < fields.Length; i++)
+            {
+                this.table.Controls.Add(new Label { Text = Utilities.GetLabel(fields[i]), AutoSize = true }, 0, i);
+                this.table.Controls.Add(new TextBox { Name = fields[i], Text = values[i], Width = 200, UseSystemPasswordChar = fields[i] == "password" }, 1, i);
+            }
+            this.Controls.Add(this.table);
+            this.table.BringToFront();
+            this.ClientSize = new Size(360, 100 + 30 * fields.Length);
+        }
+
+        public string Answer
+        {
+            get { return this.Pressed; }
+        }
+
+        public Dictionary<string, string> GetValues()
+        {
+            return this.table.Controls.OfType<TextBox>().ToDictionary(box => box.Name, box => box.Text);
+        }
+
+        protected virtual string Submit(Dictionary<string, string> values)
+        {
+            return null;
+        }
+
+        protected override void OnFormClosing(FormClosingEventArgs e)
+        {
+            string error = this.Pressed == "OK" ? this.Submit(this.GetValues()) : null;
+            if (error != null)
+            {
+                this.lblMessage.Text = error;
+                this.Pressed = null;
+                e.Cancel = true;
+            }
+            base.OnFormClosing(e);
+        }
     }
 
+    /// <summary>
+    /// Sign-in: the user name and password go to the sign-in service; a refusal is shown and the dialog stays open.
+    /// </summary>
+    public class LoginForm : FieldForm
+    {
+        private readonly string internetError;
+
+        public LoginForm(string description, bool allowRegister, string defaultUsername, string defaultPassword, string internetError)
+            : base(description, new[] { "username", "password" }, new[] { defaultUsername, defaultPassword }, allowRegister ? new[] { "Cancel", "Register", "OK" } : new[] { "Cancel", "OK" })
+        {
+            this.internetError = internetError;
+        }
+
+        public User SignedIn { get; private set; }
+
+        protected override string Submit(Dictionary<string, string> values)
+        {
+            string message = "";
+            try
+            {
+                this.SignedIn = HttpServiceUtility.RequestResult_ProtectedServices<User>(null, ref message, "", 30, "membership", "login", new object[] { values["username"], values["password"] });
+            }
+            catch (WebException)
+            {
+                return this.internetError.Replace("$appName", DialogService.GetUserFullName());
+            }
+            return this.SignedIn == null ? message : null;
+        }
+    }
+
+    /// <summary>
+    /// Activation of the application for a user with an order id and serial key, sent to the licence service.
+    /// </summary>
+    public class ActivationForm3 : FieldForm
+    {
+        private readonly User user;
+        private readonly string applicationName;
+        private readonly bool isPro;
+
+        public ActivationForm3()
+            : this(DialogService.CurrentUser, Application.ProductName, DialogService.IsProfessional(), StoredField(reg => reg.orderId), StoredField(reg => reg.serialKey)) { }
+
+        public ActivationForm3(User user, string applicationName, bool isPro, string orderId, string serialKey)
+            : base("Activate " + applicationName, new[] { "orderId", "serialKey" }, new[] { orderId, serialKey }, "Cancel", "OK")
+        {
+            this.user = user;
+            this.applicationName = applicationName;
+            this.isPro = isPro;
+        }
+
+        public User Activated { get; private set; }
+
+        private static string StoredField(Func<AppReg, string> field)
+        {
+            AppReg appReg = DialogService.GetDataContext().GetAppReg();
+            return appReg == null ? "" : field(appReg);
+        }
+
+        protected override string Submit(Dictionary<string, string> values)
+        {
+            string message = "";
+            object[] args = { this.user == null ? "" : this.user.username, this.applicationName, this.isPro, values["orderId"], values["serialKey"] };
+            try
+            {
+                this.Activated = HttpServiceUtility.RequestResult_ProtectedServices<User>(null, ref message, "", 30, "license", "activate", args);
+            }
+            catch (WebException ex)
+            {
+                return ex.Message;
+            }
+            return this.Activated == null ? message : null;
+        }
+    }
+
+    /// <summary>
+    /// The signed-in user's profile.
+    /// </summary>
     public class InfoForm : SimpleForm
     {
-        public InfoForm() : base(Application.ProductName + " " + Application.ProductVersion) { }
+        public InfoForm() : base(Describe(DialogService.CurrentUser)) { }
+
+        private static string Describe(User user)
+        {
+            return user == null ? "Not signed in." : user.username + " (" + user.firstName + " " + user.lastName + ")\n" + user.email;
+        }
     }
 
     public class OptionsForm : SimpleForm

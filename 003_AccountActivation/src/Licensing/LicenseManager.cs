@@ -60,6 +60,7 @@ namespace Licensing
 			DialogService.SetProfessional(isPro);
 			DialogService.SetTestMode(isTest);
 			DialogService.SetAppDbName(applicationDBName);
+			DialogService.SetSettings(this);
 			if (!isPro && freeMinMinutes > 0)
 			{
 				trialFilePath = Utilities.GetPubFolder(DialogService.GetAppDbName()) + "" + DialogService.GetAppDbName() + "";
@@ -93,7 +94,6 @@ namespace Licensing
 					this.StartTrialTimer(60000);
 				}
 			}
-			DialogService.SetSettings(this);
 		}
 
 		private void StartTrialTimer(int interval)

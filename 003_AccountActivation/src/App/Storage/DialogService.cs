@@ -1,6 +1,9 @@
 using System;
 using System.Collections.Generic;
+using System.Drawing;
 using System.Net;
+using System.Security.Cryptography;
+using System.Text;
 using System.Windows.Forms;
 using AccountActivation;
 using Licensing;
@@ -61,17 +64,61 @@ namespace App.Storage
             return Application.ProductName;
         }
 
-        public static string GetUserEmail() { throw new NotImplementedException(); }
+        /// <summary>
+        /// The user signed in or saved in this run, or null.
+        /// </summary>
+        internal static User CurrentUser { get; private set; }
 
-        public static string GetUserStatus() { throw new NotImplementedException(); }
+        public static string GetUserEmail()
+        {
+            return CurrentUser == null ? "" : CurrentUser.email;
+        }
 
-        public static string GetUserToken() { throw new NotImplementedException(); }
+        public static string GetUserStatus()
+        {
+            if (CurrentUser == null)
+            {
+                return "";
+            }
+            return CurrentUser.isBanned ? "banned" : CurrentUser.isLocked ? "locked" : CurrentUser.isApproved ? "approved" : "unapproved";
+        }
 
-        public static string GetAppUserKey() { throw new NotImplementedException(); }
+        /// <summary>
+        /// The licence service's last answer (code) to the stored registration, or "".
+        /// </summary>
+        public static string GetUserToken()
+        {
+            Shareable.domain.AppReg appReg = GetDataContext().GetAppReg();
+            return appReg == null ? "" : appReg.code;
+        }
 
-        public static float GetUsageRatio() { throw new NotImplementedException(); }
+        /// <summary>
+        /// A key for this application, user and machine (hex MD5 of their names).
+        /// </summary>
+        public static string GetAppUserKey()
+        {
+            using (MD5 md5 = MD5.Create())
+            {
+                byte[] hash = md5.ComputeHash(Encoding.UTF8.GetBytes(Environment.MachineName + "\n" + Environment.UserName + "\n" + appDbName));
+                return BitConverter.ToString(hash).Replace("-", "");
+            }
+        }
 
-        public static void ResetUser() { throw new NotImplementedException(); }
+        /// <summary>
+        /// The screen's scale: its dots per inch against the usual 96.
+        /// </summary>
+        public static float GetUsageRatio()
+        {
+            using (Graphics graphics = Graphics.FromHwnd(IntPtr.Zero))
+            {
+                return graphics.DpiX / 96f;
+            }
+        }
+
+        public static void ResetUser()
+        {
+            CurrentUser = null;
+        }
 
         public static void ReportMessage(string message)
         {
@@ -164,20 +211,113 @@ namespace App.Storage
             window.Dispose();
         }
 
-        public static Dictionary<string, string> ShowFieldDialog(bool isPro, string applicationDBName) { throw new NotImplementedException(); }
+        /// <summary>
+        /// Asks for the registration (order id and serial key) and stores what is entered; gives it, or nothing after Cancel.
+        /// </summary>
+        public static Dictionary<string, string> ShowFieldDialog(bool isPro, string applicationDBName)
+        {
+            string title = "Register " + GetUserFullName() + (isPro ? " Professional" : "");
+            using (FieldForm form = new FieldForm(title, new[] { "orderId", "serialKey" }, new[] { "", "" }, "Cancel", "OK"))
+            {
+                form.ShowDialog();
+                if (form.Answer != "OK")
+                {
+                    return new Dictionary<string, string>();
+                }
+                GetDataContext().SaveRegistration(applicationDBName, form.GetValues());
+                return form.GetValues();
+            }
+        }
 
-        public static User ShowLoginDialog(Form parent, string description, bool allowRegister, string defaultUsername, string defaultPassword, string internetError) { throw new NotImplementedException(); }
+        /// <summary>
+        /// Sign-in; gives the user the sign-in service accepts, or null. Register opens the site's registration page.
+        /// </summary>
+        public static User ShowLoginDialog(Form parent, string description, bool allowRegister, string defaultUsername, string defaultPassword, string internetError)
+        {
+            using (LoginForm form = new LoginForm(description, allowRegister, defaultUsername, defaultPassword, internetError))
+            {
+                form.StartPosition = FormStartPosition.CenterParent;
+                form.ShowDialog(parent);
+                if (form.Answer == "Register")
+                {
+                    GetDataContext().OpenRegistrationPage();
+                }
+                if (form.SignedIn != null)
+                {
+                    CurrentUser = form.SignedIn;
+                }
+                return form.SignedIn;
+            }
+        }
 
-        public static User ShowActivationDialog(User user, string applicationName, bool isPro, string orderId, string serialKey) { throw new NotImplementedException(); }
+        /// <summary>
+        /// Activation; gives the user the licence service activates, or null.
+        /// </summary>
+        public static User ShowActivationDialog(User user, string applicationName, bool isPro, string orderId, string serialKey)
+        {
+            using (ActivationForm3 form = new ActivationForm3(user, applicationName, isPro, orderId, serialKey))
+            {
+                form.StartPosition = FormStartPosition.CenterParent;
+                form.ShowDialog();
+                if (form.Activated != null)
+                {
+                    CurrentUser = form.Activated;
+                }
+                return form.Activated;
+            }
+        }
 
-        public static void ShowTypeDialog(int typeId) { throw new NotImplementedException(); }
+        public static void ShowTypeDialog(int typeId)
+        {
+            ShowPlainDialog(new SimpleForm("Type #" + typeId));
+        }
 
-        public static void ShowMainDialog() { throw new NotImplementedException(); }
+        /// <summary>
+        /// Signs the user out and shows the main window.
+        /// </summary>
+        public static void ShowMainDialog()
+        {
+            ResetUser();
+            ShowPlainDialog(new MainForm());
+        }
 
-        public static void ShowUserDialog(string username) { throw new NotImplementedException(); }
+        /// <summary>
+        /// Gives the current user (a new one if none) that name and shows it.
+        /// </summary>
+        public static void ShowUserDialog(string username)
+        {
+            CurrentUser = CurrentUser ?? new User();
+            CurrentUser.username = username;
+            ShowPlainDialog(new SimpleForm(username));
+        }
 
-        public static void ShowUserProfile(string applicationName, User user) { throw new NotImplementedException(); }
+        /// <summary>
+        /// Keeps the user as the current one and shows its profile.
+        /// </summary>
+        public static void ShowUserProfile(string applicationName, User user)
+        {
+            CurrentUser = user;
+            InfoForm form = new InfoForm();
+            form.Text = applicationName;
+            ShowPlainDialog(form);
+        }
 
-        public static void ShowStartupDialog(string applicationName) { throw new NotImplementedException(); }
+        /// <summary>
+        /// Signs the user out and shows the application's start window.
+        /// </summary>
+        public static void ShowStartupDialog(string applicationName)
+        {
+            ResetUser();
+            ShowPlainDialog(new SimpleForm(applicationName));
+        }
+
+        private static void ShowPlainDialog(Form form)
+        {
+            using (form)
+            {
+                form.StartPosition = FormStartPosition.CenterParent;
+                form.ShowDialog();
+            }
+        }
     }
 }

@@ -1,9 +1,18 @@
-using System;
+using App.Storage;
 
 namespace Shareable.services
 {
     public static class LicenseFiles
     {
-        public static void HandleProStartup(bool isPro) { throw new NotImplementedException(); }
+        /// <summary>
+        /// A professional build has its stored registration checked again with the licence service.
+        /// </summary>
+        public static void HandleProStartup(bool isPro)
+        {
+            if (isPro)
+            {
+                DialogService.GetDataContext().RefreshRegistrationView();
+            }
+        }
     }
 }
