@@ -1,4 +1,5 @@
 Imports App.Chat
+Imports App.Data
 Imports ChatAutomation
 Imports Stubs
 Imports Support
@@ -56,64 +57,107 @@ Public Class DialogTests
     End Sub
 
     <Fact>
-    Sub DialogsOpenFromTheirCalls()
-        ' the editor as CategoryPostingService.ShowPostingDialog opens it: its images load, an empty text is refused
+    Sub PostingEditorStoresAndRefillsTheList()
+        Dim forum As New ForumRepository()
+        Dim news As New CommonClass.domain.Category()
+        news.setName("News")
+        forum.InsertCategory(news)
+        ' CategoryPostingService's constructor stops on a hidden query (README): the test makes the service
+        ' without it and gives it the ForumRepository that the constructor makes
+        Dim service As CategoryPostingService = CType(Runtime.Serialization.FormatterServices.GetUninitializedObject(GetType(CategoryPostingService)), CategoryPostingService)
+        GetType(CategoryPostingService).GetField("centralizeNoteService", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).SetValue(service, forum)
         Dim postings As New ListBox()
-        Dim editor As New EditorForm()
-        editor.Configure("EditItem", 1, Nothing, postings, Nothing)
-        AppUtility.CenterPopup(main, editor)
+
+        service.ShowPostingDialog("EditItem", 1, postings, main, service)
+        Dim editor As EditorForm = Opened(Of EditorForm)()
         Assert.NotNull(CType(Field(editor, "btnBold"), Button).Image)
         Click(editor, "btnSubmit")
         Assert.Single(boxes)
+        Field(editor, "rtfBox").Text = "hello"
+        Click(editor, "btnSubmit")
+        ' stored; its link to the category has a hidden column name, so the editor stays open
+        Assert.Contains("hello", CStr(Scalar("SELECT Text FROM Postings WHERE ID = 1")))
         Assert.True(editor.Visible)
 
+        ' linked by the test; edited, the posting is stored and the list refilled
+        Scalar("INSERT INTO Categories_Postings VALUES (1, 1)")
+        Dim posting As New TextEntry()
+        posting.SetId(1)
+        service.ShowPostingDialog("EditText", 1, postings, main, service, posting)
+        editor = Application.OpenForms.OfType(Of EditorForm)().Last()
+        Field(editor, "rtfBox").Text = "bye"
+        Click(editor, "btnSubmit")
+        Assert.True(editor.IsDisposed)
+        Assert.Contains("bye", postings.Items.Cast(Of TextEntry)().Single().GetText())
+        Assert.Single(boxes)
+        Assert.Empty(errors)
+    End Sub
+
+    <Fact>
+    Sub DialogsOpenFromTheirCalls()
         AppUtility.ShowRtfMessage(main, "{\rtf1 Hello \b bold\b0}")
         Assert.Equal("Hello bold", Field(Opened(Of UpgradeForm)(), "txtUpgrade").Text)
 
         AppUtility.ShowProgramPopup(main, 3)
         Assert.Same(main, Opened(Of ContactForm)().Owner)
 
-        ' no chat program here: the room list stays empty
+        ' no chat program here: the chat-window classes' first user32 call fails while the list is filled
         Dim picker As New RoomPickerForm()
         picker.Configure(New Label(), False)
         picker.Show()
         Application.DoEvents()
         Assert.Empty(CType(Field(picker, "listRoom"), ListBox).Items)
+        Assert.NotEmpty(errors)
 
         ' the language editor hands its text to LanguageService, whose hidden SQL fails: it says so and stays
         Dim languages As New LanguageEditorForm()
         languages.BindLanguage(New ListBox(), New LanguageService(), New Hashtable(), "")
         languages.Show()
+        Click(languages, "btnLangSave")
         Field(languages, "txtLangId").Text = "en"
         Field(languages, "rtfLanguage").Text = "English"
         Click(languages, "btnLangSave")
         Assert.Equal(2, boxes.Count)
         Assert.True(languages.Visible)
+        Assert.All(errors, Sub(e) Assert.IsType(Of EntryPointNotFoundException)(e))
     End Sub
 
     <Fact>
     Sub LicenceCheckIsRefusedAndOpensActivation()
+        ' the licence file's path is a hidden literal: the current directory itself
+        Assert.Throws(Of UnauthorizedAccessException)(Sub() LicenseManager.SaveLicense("", "app", "ann@mail.example", "1234567890ABCD"))
+        Dim email As String = "?", serial As String = "?"
+        LicenseManager.GetStoredCredentials(email, serial)
+        Assert.Equal({"", ""}, {email, serial})
+        Assert.Throws(Of NullReferenceException)(Sub() LicenseManager.IsLicenseValid(""))
+
         Using server As New LicenseServer(AppResources.anq)
             LicenseManager.CheckLicenseAndStart(main)
-            Assert.NotEmpty(server.Requests)
-            Assert.All(server.Requests, Sub(request) Assert.StartsWith("/licence/", request))
+            ' asked twice with the machine code; each refusal's second field is shown
+            Assert.Equal(2, server.Requests.Length)
+            Assert.All(server.Requests, Sub(request) Assert.Equal("/licence/" & LicenseManager.GetMachineCode(), Uri.UnescapeDataString(request)))
+            Assert.Equal({"False", "False"}, boxes)
             Assert.False(main.Enabled)
             Dim activation As ActivationForm = Opened(Of ActivationForm)()
+            ' its Load stops on a user32 call (SetForegroundWindow)
+            Assert.NotEmpty(errors)
+            Assert.All(errors, Sub(e) Assert.IsType(Of EntryPointNotFoundException)(e))
 
-            ' refused before the server is asked
-            Dim asked As Integer = server.Requests.Length
+            ' refused before the server is asked: an empty order id, a short serial, and (hidden text) any order id
             boxes.Clear()
-            Field(activation, "txtOrderId").Text = ""
             Click(activation, "btnActivate")
             Field(activation, "txtOrderId").Text = "order-1"
             Field(activation, "txtSerial").Text = "short"
             Click(activation, "btnActivate")
-            Assert.Equal(2, boxes.Count)
+            Field(activation, "txtSerial").Text = "1234567890ABCD"
+            Click(activation, "btnActivate")
+            Assert.Equal(3, boxes.Count)
             Assert.Contains("at least", boxes(1))
-            Assert.Equal(asked, server.Requests.Length)
+            Assert.Equal(2, server.Requests.Length)
+            Assert.True(activation.Visible)
 
-            Call New SessionChecker().IsTimedOut()
-            Assert.Contains("/session/dataSource", server.Requests)
+            Assert.False(New SessionChecker().IsTimedOut())
+            Assert.Equal("/session/dataSource", server.Requests.Last())
         End Using
     End Sub
 End Class
