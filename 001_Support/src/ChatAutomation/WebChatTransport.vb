@@ -9,13 +9,12 @@ Public Class WebChatTransport
     Private Const VK_V As Byte = &H56
     Private Const KEYEVENTF_KEYUP As Integer = 2
 
-    Private Declare Function SetForegroundWindow Lib "user32" (ByVal hwnd As IntPtr) As Boolean
     Private Declare Sub keybd_event Lib "user32" (ByVal key As Byte, ByVal scan As Byte, ByVal flags As Integer, ByVal extraInfo As Integer)
 
     Public Sub SendText(ByVal room As String, ByVal text As String, ByVal nickReplacement As String)
         Dim roomHwnd As IntPtr = NativeWindowApi.FindWindow(Nothing, room)
         If roomHwnd = IntPtr.Zero OrElse text = "" Then Return
-        SetForegroundWindow(roomHwnd)
+        WindowTools.yj(roomHwnd)
         Clipboard.SetText(text)
         keybd_event(VK_CONTROL, 0, 0, 0)
         keybd_event(VK_V, 0, 0, 0)
