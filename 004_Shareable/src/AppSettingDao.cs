@@ -597,7 +597,7 @@ namespace Shareable
             Boolean result = true;
             try
             {
-                sqlString = "update " + TABLE_NAME_BAN + " set id = " + ban.getId().ToString();
+                sqlString = "update " + TABLE_NAME_BAN + " where id = " + ban.getId().ToString();
                 updateSqlRecordBySqlString(sqlString, convertToDictionary(ban));
             }
             catch

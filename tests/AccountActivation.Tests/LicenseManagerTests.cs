@@ -3,6 +3,9 @@ using System.Collections.Generic;
 using System.Diagnostics;
 using System.IO;
 using System.Linq;
+using System.Net;
+using System.Net.Sockets;
+using System.Threading;
 using System.Windows.Forms;
 using App.Storage;
 using Licensing;
@@ -251,6 +254,10 @@ namespace AccountActivation.Tests
             Assert.Contains("stored: True", expiring.Item2);
             Assert.Contains("stored: False", expiring.Item2);
             Assert.Contains("open forms: 0", expiring.Item2);
+            // Professional, the licence address answers with a page that is no service answer: refused, the run ends.
+            var html = Run("html");
+            Assert.Contains("XML", html.Item2);
+            Assert.Contains("open forms: 0", html.Item2);
         }
 
         [Fact]
@@ -319,9 +326,12 @@ namespace AccountActivation.Tests
             };
             using (Process child = Process.Start(start))
             {
-                string output = child.StandardOutput.ReadToEnd() + child.StandardError.ReadToEnd();
-                Assert.True(child.WaitForExit(60000));
-                return Tuple.Create(child.ExitCode, output);
+                var output = child.StandardOutput.ReadToEndAsync();
+                var errors = child.StandardError.ReadToEndAsync();
+                bool ended = child.WaitForExit(60000);
+                if (!ended) child.Kill();
+                Assert.True(ended);
+                return Tuple.Create(child.ExitCode, output.Result + errors.Result);
             }
         }
 
@@ -334,13 +344,14 @@ namespace AccountActivation.Tests
             string db = args[0], mode = args[1];
             using (var server = new ServiceServer())
             {
-                DialogService.SiteUrl = server.Url;
+                DialogService.SiteUrl = mode == "html" ? ServeHtml() : server.Url;
                 if (mode == "trial")
                 {
                     Console.WriteLine(new LicenseManager(true, true, db, 1, 2).IsRegistered() + " " + new LicenseManager(true, false, db, 1, 2).IsRegistered());
                     return 0;
                 }
-                var manager = new LicenseManager(true, mode == "pro", db);
+                bool isPro = mode == "pro" || mode == "html";
+                var manager = new LicenseManager(true, isPro, db);
                 manager.SetSuppressErrors(mode != "loud");
                 var form = new Form();
                 if (mode == "quiet" || mode == "loud")
@@ -355,10 +366,34 @@ namespace AccountActivation.Tests
                     };
                 }
                 else
-                    form.Shown += (s, e) => CheckInChild(manager, form, db, mode == "pro");
+                    form.Shown += (s, e) => CheckInChild(manager, form, db, isPro);
                 Application.Run(form);
             }
             return 0;
+        }
+
+        /// <summary>
+        /// Answers every request on a free port of this machine with an HTML page; gives its address.
+        /// </summary>
+        static string ServeHtml()
+        {
+            var probe = new TcpListener(IPAddress.Loopback, 0);
+            probe.Start();
+            string url = "http://localhost:" + ((IPEndPoint)probe.LocalEndpoint).Port + "/";
+            probe.Stop();
+            var listener = new HttpListener();
+            listener.Prefixes.Add(url);
+            listener.Start();
+            new Thread(() =>
+            {
+                while (true)
+                {
+                    HttpListenerContext context = listener.GetContext();
+                    using (var page = new StreamWriter(context.Response.OutputStream))
+                        page.Write("<html><body>Moved</body></html>");
+                }
+            }) { IsBackground = true }.Start();
+            return url;
         }
 
         static void CheckInChild(LicenseManager manager, Form form, string db, bool isPro)

@@ -11,6 +11,11 @@ namespace Shareable.Tests
     {
         private static SiteService createService()
         {
+            return new SiteService(createDatabase(), "sqlite");
+        }
+
+        private static string createDatabase()
+        {
             string file = Path.Combine(Path.GetTempPath(), Guid.NewGuid() + ".db");
             string connectionString = "Data Source=" + file;
             using (var connection = new SqliteConnection(connectionString))
@@ -18,7 +23,7 @@ namespace Shareable.Tests
                 connection.Open();
                 new SqliteCommand(File.ReadAllText(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Shareable.schema.sql")), connection).ExecuteNonQuery();
             }
-            return new SiteService(connectionString, "sqlite");
+            return connectionString;
         }
 
         [Fact]
@@ -59,6 +64,20 @@ namespace Shareable.Tests
             Assert.Single(service.getAllSites());
             service.deleteAllSites();
             Assert.Empty(service.getSites(new[] { first }));
+        }
+
+        [Fact]
+        public void AStoredBanIsUpdated()
+        {
+            var dao = new AppSettingDao(createDatabase(), "sqlite");
+            var ban = new Ban();
+            ban.setUsername("mira");
+            ban.setMessage("spam");
+            ban.setExpiredDate(DateTime.Today);
+            ban.setId(dao.addBan(ban));
+            ban.setMessage("flood");
+            Assert.True(dao.updateBan(ban));
+            Assert.Equal("flood", dao.getBanById(ban.getId()).getMessage());
         }
 
         [Fact]

@@ -99,7 +99,12 @@ Public Class DialogTests
         Assert.Equal("Hello bold", Field(Opened(Of UpgradeForm)(), "txtUpgrade").Text)
 
         AppUtility.ShowProgramPopup(main, 3)
-        Assert.Same(main, Opened(Of ContactForm)().Owner)
+        Dim contact As ContactForm = Opened(Of ContactForm)()
+        Assert.Same(main, contact.Owner)
+        Assert.Equal(New Point(CInt(main.Left + (main.Width - contact.Width) / 2), CInt(main.Top + (main.Height - contact.Height) / 2)), contact.Location)
+
+        ' a group code shorter than four digits is refused before any window is looked for
+        Assert.False(New ChatRoomAutomator("").TryOpenGroup("mira", 12))
 
         ' no chat program here: the chat-window classes' first user32 call fails while the list is filled
         Dim picker As New RoomPickerForm()
@@ -157,6 +162,8 @@ Public Class DialogTests
             Assert.True(activation.Visible)
 
             Assert.False(New SessionChecker().IsTimedOut())
+            ' an address that is not HTTP answers nothing, as an unreachable one
+            Assert.Equal("", AppUtility.DownloadPage("file:///tmp/"))
             Assert.Equal("/session/dataSource", server.Requests.Last())
         End Using
     End Sub

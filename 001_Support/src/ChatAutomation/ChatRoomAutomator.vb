@@ -1118,7 +1118,7 @@ Public Class ChatRoomAutomator
         If groupOwner = "" Then
             Return False
         End If
-        If Len(code) < 4 Then
+        If Len(CStr(code)) < 4 Then
             Return False
         End If
         Dim hwndRoom As IntPtr = NativeWindowApi.FindWindow("", "")

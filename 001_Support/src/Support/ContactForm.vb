@@ -13,6 +13,7 @@ Public Class ContactForm
     Public Sub New()
         Text = AppResources.AppTitle
         ClientSize = New Size(260, 60)
+        StartPosition = FormStartPosition.Manual
         lnkProgram.Text = "Open the program's page"
         lnkProgram.Dock = DockStyle.Fill
         lnkProgram.TextAlign = ContentAlignment.MiddleCenter

@@ -137,12 +137,11 @@ Public Class AppUtility
     ''' <returns>Response string.</returns>
     Public Shared Function DownloadPage(ByVal strURL As String, Optional ByVal timeout As Integer = 60,
                                         Optional ByVal userAgent As String = "macrosite.example") As String
-        'Create a Web request object.
-        Dim httpWebRequest As HttpWebRequest = CType(WebRequest.Create(strURL), HttpWebRequest)
-        httpWebRequest.Timeout = timeout * 1000
-        httpWebRequest.UserAgent = userAgent
-
         Try
+            'Create a Web request object.
+            Dim httpWebRequest As HttpWebRequest = CType(WebRequest.Create(strURL), HttpWebRequest)
+            httpWebRequest.Timeout = timeout * 1000
+            httpWebRequest.UserAgent = userAgent
 
             Dim webResponse As HttpWebResponse = CType(httpWebRequest.GetResponse(), HttpWebResponse)
             Dim reader As StreamReader = New StreamReader(webResponse.GetResponseStream())

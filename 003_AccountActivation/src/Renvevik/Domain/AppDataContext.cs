@@ -123,7 +123,7 @@ namespace Renvevik.Domain
             {
                 accepted = HttpServiceUtility.RequestResult_ProtectedServices<bool>(false, ref message, "", 30, "license", "checkRegistration", new object[] { this.DbName, regInfo[0], regInfo[1] });
             }
-            catch (WebException ex)
+            catch (Exception ex)
             {
                 message = ex.Message;
             }
