@@ -22,11 +22,7 @@ namespace Stubs
         /// </summary>
         public ServiceServer()
         {
-            TcpListener probe = new TcpListener(IPAddress.Loopback, 0);
-            probe.Start();
-            int port = ((IPEndPoint)probe.LocalEndpoint).Port;
-            probe.Stop();
-            this.Url = "http://localhost:" + port + "/";
+            this.Url = FreeUrl();
             this.listener.Prefixes.Add(this.Url);
             this.listener.Start();
             new Thread(this.Serve) { IsBackground = true }.Start();
@@ -36,6 +32,18 @@ namespace Stubs
         /// The address to set as the services' address (DialogService.SiteUrl).
         /// </summary>
         public string Url { get; private set; }
+
+        /// <summary>
+        /// An http address on a free port of this machine.
+        /// </summary>
+        public static string FreeUrl()
+        {
+            TcpListener probe = new TcpListener(IPAddress.Loopback, 0);
+            probe.Start();
+            int port = ((IPEndPoint)probe.LocalEndpoint).Port;
+            probe.Stop();
+            return "http://localhost:" + port + "/";
+        }
 
         public void Dispose()
         {

@@ -4,7 +4,6 @@ using System.Diagnostics;
 using System.IO;
 using System.Linq;
 using System.Net;
-using System.Net.Sockets;
 using System.Threading;
 using System.Windows.Forms;
 using App.Storage;
@@ -377,10 +376,7 @@ namespace AccountActivation.Tests
         /// </summary>
         static string ServeHtml()
         {
-            var probe = new TcpListener(IPAddress.Loopback, 0);
-            probe.Start();
-            string url = "http://localhost:" + ((IPEndPoint)probe.LocalEndpoint).Port + "/";
-            probe.Stop();
+            string url = ServiceServer.FreeUrl();
             var listener = new HttpListener();
             listener.Prefixes.Add(url);
             listener.Start();
