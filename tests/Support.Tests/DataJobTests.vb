@@ -23,6 +23,7 @@ Public Class DataJobTests
         Assert.Equal({"H2O?"}, Texts(quiz.GetQuestionsByCategory(science)))
         Assert.Equal({"Do re?"}, Texts(quiz.GetQuestions("choice")))
         Assert.Equal({"Music", "Science"}, quiz.GetCategories("trivia").Select(Function(c) c.getName()).OrderBy(Function(n) n).ToArray())
+        Assert.All(quiz.GetCategories("trivia"), Sub(c) Assert.Equal(1, c.getTotalQuestions()))
 
         Dim question As Question = quiz.GetQuestionsByCategory(science)(0)
         question.setAnswer("Ice")
@@ -83,6 +84,10 @@ Public Class DataJobTests
 
         users.DeleteUser("alice")
         Assert.Equal({"bob"}, users.GetUserNames().ToArray())
+        ' a command that fails leaves the connection closed for the next one
+        Scalar("ALTER TABLE Users RENAME TO Members")
+        Assert.ThrowsAny(Of Exception)(Sub() users.ResetStore())
+        Scalar("ALTER TABLE Members RENAME TO Users")
         users.ResetStore()
         Assert.Empty(users.GetUsers())
     End Sub

@@ -75,9 +75,10 @@ Public Class DialogTests
         Assert.Single(boxes)
         Field(editor, "rtfBox").Text = "hello"
         Click(editor, "btnSubmit")
-        ' stored; its link to the category has a hidden column name, so the editor stays open
+        ' stored; its link to the category has a hidden column name, which the editor reports and stays open
         Assert.Contains("hello", CStr(Scalar("SELECT Text FROM Postings WHERE ID = 1")))
         Assert.True(editor.Visible)
+        Assert.Equal(2, boxes.Count)
 
         ' linked by the test; edited, the posting is stored and the list refilled
         Scalar("INSERT INTO Categories_Postings VALUES (1, 1)")
@@ -89,7 +90,14 @@ Public Class DialogTests
         Click(editor, "btnSubmit")
         Assert.True(editor.IsDisposed)
         Assert.Contains("bye", postings.Items.Cast(Of TextEntry)().Single().GetText())
-        Assert.Single(boxes)
+        Assert.Equal(2, boxes.Count)
+
+        ' opened on a posting, the editor adds it again as a new one
+        posting.SetText("again")
+        service.ShowPostingDialog("", 1, postings, main, service, posting)
+        editor = Application.OpenForms.OfType(Of EditorForm)().Last()
+        Click(editor, "btnAddAsNew")
+        Assert.Equal(2L, Scalar("SELECT COUNT(*) FROM Postings"))
         Assert.Empty(errors)
     End Sub
 

@@ -9,6 +9,9 @@ Public Class UtilityTests
         Assert.NotEqual("meet at noon", secret)
         Assert.Equal("meet at noon", CryptoHelper.DecryptDes(secret, "key12345"))
         Assert.NotEqual("meet at noon", CryptoHelper.DecryptDes(secret, "otherkey"))
+        ' a failure gives no text that could pass for cipher or plain text
+        Assert.ThrowsAny(Of Exception)(Sub() CryptoHelper.EncryptDes("meet at noon", "key"))
+        Assert.Null(CryptoHelper.DecryptDes("meet at noon", "key12345"))
     End Sub
 
     <Fact>
@@ -42,6 +45,16 @@ Public Class UtilityTests
         AppUtility.RemoveDuplicates(names)
         Assert.Equal({"ann", "bob"}, names)
         Assert.Equal({"ann", "cy"}, AppUtility.ListDifference(New List(Of String) From {"ann", "bob", "cy"}, New List(Of String) From {"bob"}).ToArray())
+
+        ' every format of the captured clipboard comes back
+        Dim data As New DataObject()
+        data.SetData("first", "one")
+        data.SetData("second", "two")
+        Clipboard.SetDataObject(data, True)
+        AppUtility.CaptureClipboard()
+        Clipboard.Clear()
+        AppUtility.RestoreClipboard()
+        Assert.Equal({"one", "two"}, {Clipboard.GetData("first"), Clipboard.GetData("second")})
     End Sub
 
     <Fact>
@@ -54,9 +67,14 @@ Public Class UtilityTests
         Dim markup As String = RichTextHelper.ConvertRtfToMarkup(box.Rtf)
         Assert.Matches("pl.+ain", markup)
         Assert.DoesNotContain("plain", markup)
+        box.Select(3, 2)
+        box.SelectionColor = Color.FromArgb(0, 0, 255)
+        Assert.Contains("#0000FF", RichTextHelper.ConvertRtfToMarkup(box.Rtf))
 
         Dim gradient As New RichTextBox()
-        Assert.Equal("Gradient text", RichTextFormatter.CreateGradientText("Gradient text", Color.Red, Color.Blue, True, False, False, 12, gradient))
+        Assert.StartsWith("{\rtf", RichTextFormatter.CreateGradientText("Gradient text", Color.Red, Color.Blue, True, False, False, 12, gradient))
+        Assert.Equal("Gradient text", gradient.Text)
+        Assert.StartsWith("{\rtf", RichTextFormatter.CreateGradientText("Gradient text", Color.Red, Color.Blue, True, False, False, 12))
         Assert.True(gradient.SelectionFont.Bold)
         Assert.Equal(12.0F, gradient.SelectionFont.Size)
     End Sub

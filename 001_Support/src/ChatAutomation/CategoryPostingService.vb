@@ -33,7 +33,7 @@ Namespace ChatAutomation
         End Function
 
         Public Function SubmitPosting(ByVal categoryId As Integer, ByVal postingText As String, Optional key As String = "", Optional checkKey As Boolean = False) As Integer
-            Me.centralizeNoteService.InsertPosting(categoryId, postingText, key, checkKey)
+            Return Me.centralizeNoteService.InsertPosting(categoryId, postingText, key, checkKey)
         End Function
 
         Public Sub DeleteCategory(ByVal categoryName As String)

@@ -272,7 +272,7 @@ Public Class ChatRoomAutomator
         text = ReadUserEntry(room, 0)
         Return text
     End Function
-    Public Sub ApplyUserActivation(room As String, username As String, activated As Boolean)
+    Public Sub ApplyUserActivation(room As String, username As String, ByRef activated As Boolean)
         activated = False
         Dim userIndex As Integer = -1
         Dim currentUser As String = ReadRoomText(room)
@@ -448,6 +448,7 @@ Public Class ChatRoomAutomator
             cHwnd = CLng(lines(2))
 
             If objSysList.GetItemCount(CInt(cHwnd)) > 0 Then
+                hwndSystemListView = CInt(cHwnd)
                 Return cHwnd
             End If
         Next
@@ -458,10 +459,10 @@ Public Class ChatRoomAutomator
     End Function
     Public Function ReadChatText(ByRef lastTextLength As Long, room As String, Optional autoClearTextLength As Integer = 0, Optional saveLog As Boolean = False) As String
         If isExtendedMode Then
-            Return chatGroupVTDDEVB6.GetText(roomTextLength, room, 0, False)
+            Return chatGroupVTDDEVB6.GetText(lastTextLength, room, 0, False)
         End If
         If isExtendedMode2 Then
-            Return chatGroupLPDDEVB6.GetText(roomTextLength, room)
+            Return chatGroupLPDDEVB6.GetText(lastTextLength, room)
         End If
 
         Dim out_Text As String = ""
@@ -477,7 +478,7 @@ Public Class ChatRoomAutomator
             JoinRoom(room)
         End If
 
-        retstr = GetRoomMessage(New IntPtr(roomEditHWND), roomTextLength)
+        retstr = GetRoomMessage(New IntPtr(roomEditHWND), lastTextLength)
         If retstr <> "" Then
             pos = InStrRev(retstr, "")
             res = pos > 0
@@ -797,7 +798,7 @@ Public Class ChatRoomAutomator
             className = Space(256)
             length = GetClassName(childHwnd.ToInt32(), className, 255)
             className = Left(className, CInt(length))
-            MsgBox(className)
+            Debug.WriteLine(className)
             SearchChildWindow(childHwnd, findChildName, level + 1)
             childHwnd = NativeWindowApi.GetWindow(childHwnd, GW_HWNDNEXT)
         Loop
@@ -1299,8 +1300,9 @@ Public Class ChatRoomAutomator
         Dim hwnd As Long = NativeWindowApi.GetForegroundWindow().ToInt64()
         Dim length As Long = GetWindowTextLength(New IntPtr(hwnd))
         If length > 0 Then
-            Dim title As String = Space(255)
-            GetWindowText(New IntPtr(hwnd), title, CInt(length + 1))
+            Dim title As String = Space(CInt(length + 1))
+            length = GetWindowText(New IntPtr(hwnd), title, CInt(length + 1))
+            title = Left(title, CInt(length))
             Dim lowerTitle As String = LCase(title)
             If lowerTitle.Contains("") Or lowerTitle.Contains("") Or lowerTitle.Contains("") Then
                 Return title

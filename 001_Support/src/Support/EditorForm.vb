@@ -238,12 +238,13 @@ Public Class EditorForm
                     MsgBox("", MsgBoxStyle.Critical, AppInfo.ComName)
                     Exit Sub
                 End If
+                MsgBox(ex.Message, MsgBoxStyle.Critical, AppInfo.ComName)
             End Try
         End If
     End Sub
 
     Private Sub btnAddAsNew_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnAddAsNew.Click
-        action = ""
+        action = "EditItem"
         btnSubmit_Click(sender, e)
     End Sub
 End Class

@@ -204,7 +204,7 @@ Public Class LanguageEditorForm
                         rtfinfo = rtfLanguage.Text
                     End If
                     If action.Contains("اضاف") Then
-                        ls.Add(txtLangId.Text, rtfinfo)
+                        ls.Add(langId, rtfinfo)
                     Else
                         Try
                             ls.Update(langId, rtfinfo)

@@ -4,7 +4,7 @@ Imports System.Text
 Namespace Support
 Public Class ListViewNative
     'Windows Messages
-    Private Const LVM_GETITEMTEXT As UInteger = &H102D
+    Private Const LVM_GETITEMTEXT As UInteger = &H1073
     Private Const LVM_GETITEMCOUNT As UInteger = &H1004
     Private Const LVM_GETHEADER As UInteger = &H101F
     Private Const HDM_GETITEMCOUNT As UInteger = &H1200
@@ -16,7 +16,7 @@ Public Class ListViewNative
         Public SubItem As Integer
         Public State As Integer
         Public StateMask As Integer
-        Public Text As StringBuilder
+        Public Text As IntPtr
         Public TextMax As Integer
         Public Image As Integer
         Public Param As IntPtr
@@ -49,9 +49,8 @@ Public Class ListViewNative
     Private Shared Function getText(ByVal listViewHandle As IntPtr, ByVal itemIndex As Integer, ByVal subItemIndex As Integer) As String
         Dim lvitem As New ListViewItemData
         lvitem.SubItem = subItemIndex
-        Dim sText As New StringBuilder(256)
-        lvitem.Text = sText
-        lvitem.TextMax = sText.Capacity
+        lvitem.TextMax = 256
+        lvitem.Text = Marshal.AllocHGlobal(lvitem.TextMax * 2)
 
         ' Put the item structure into the buffer
         Dim ipLvItem As IntPtr
@@ -60,11 +59,13 @@ Public Class ListViewNative
 
         'The LVM_GETITEMTEXT message copies the text of a given subitem to a buffer.
         SendMessage(listViewHandle, LVM_GETITEMTEXT, New IntPtr(itemIndex), ipLvItem)
+        Dim sText As String = Marshal.PtrToStringUni(CType(Marshal.PtrToStructure(ipLvItem, GetType(ListViewItemData)), ListViewItemData).Text)
 
         'We don't need it anymore.
+        Marshal.FreeHGlobal(lvitem.Text)
         Marshal.FreeHGlobal(ipLvItem)
 
-        Return sText.ToString
+        Return sText
     End Function
 End Class
 End Namespace

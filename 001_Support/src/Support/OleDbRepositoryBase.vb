@@ -32,6 +32,7 @@ Namespace Support
                     ids.Add(CInt(row(0)))
                 Next
             Catch ex As Exception
+                Throw
             End Try
             Return ids.ToArray()
         End Function
@@ -131,8 +132,11 @@ Namespace Support
             command.Connection = Connection2
             adapter = New OleDbDataAdapter()
             adapter.UpdateCommand = command
-            adapter.UpdateCommand.ExecuteNonQuery()
-            Connection2.Close()
+            Try
+                adapter.UpdateCommand.ExecuteNonQuery()
+            Finally
+                Connection2.Close()
+            End Try
         End Sub
 
         ''' <summary>

@@ -89,9 +89,9 @@ Public Class AppUtility
     ''' <returns>Integer value.</returns>
     Public Shared Function RandomInt(ByVal min As Integer, ByVal max As Integer) As Integer
         Dim r As Integer
-        Dim ra As Random
+        Static ra As Random
 
-        ra = New Random
+        If ra Is Nothing Then ra = New Random
         r = ra.Next(min, max)
         Return r
     End Function
@@ -638,6 +638,7 @@ Public Class AppUtility
     Public Shared Function GetClipboardItems() As Dictionary(Of String, Object)
         Dim dict As New Dictionary(Of String, Object)
         Dim clip As IDataObject = Clipboard.GetDataObject
+        If clip Is Nothing Then Return dict
         Dim formats() As String = clip.GetFormats
 
         Dim i As Integer
@@ -650,12 +651,14 @@ Public Class AppUtility
 
     Public Shared Sub WriteClipboardItems(ByVal dict As Dictionary(Of String, Object))
         Clipboard.Clear()
+        Dim data As New DataObject()
         For Each key As String In dict.Keys
             Try
-                Clipboard.SetData(key, dict.Item(key))
+                data.SetData(key, dict.Item(key))
             Catch ex As Exception
             End Try
         Next
+        Clipboard.SetDataObject(data, True)
     End Sub
 
     Public Shared Sub CaptureClipboard()

@@ -15,7 +15,7 @@ Public Class CryptoHelper
             cr1.FlushFinalBlock()
             Return Convert.ToBase64String(ms.ToArray())
         Catch ex As Exception
-            Return ex.Message
+            Throw
         End Try
 
     End Function
@@ -36,7 +36,7 @@ Public Class CryptoHelper
             Dim encoding As System.Text.Encoding = System.Text.Encoding.UTF8
             Return encoding.GetString(ms.ToArray())
         Catch ex As Exception
-            Return ex.Message
+            Return Nothing
         End Try
 
     End Function

@@ -7,9 +7,12 @@ Public Class FileHelper
         Dim fs As FileStream = File.Create(filePath)
         Dim bw As BinaryWriter = New BinaryWriter(fs)
 
-        bw.Write(obj)
-        bw.Close()
-        fs.Close()
+        Try
+            bw.Write(obj)
+        Finally
+            bw.Close()
+            fs.Close()
+        End Try
     End Sub
 
     '讀位元檔案為字串
@@ -17,10 +20,12 @@ Public Class FileHelper
         '二進位檔案
         Dim bytes As FileStream = File.OpenRead(filePath)
         Dim binaryData As BinaryReader = New BinaryReader(bytes)
-        Dim readAsString As String = binaryData.ReadString()
-        binaryData.Close()
-        bytes.Close()
-        Return readAsString
+        Try
+            Return binaryData.ReadString()
+        Finally
+            binaryData.Close()
+            bytes.Close()
+        End Try
     End Function
 
     ' 二進位讀寫- Class

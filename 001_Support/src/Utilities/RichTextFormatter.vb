@@ -21,11 +21,11 @@ Public Class RichTextFormatter
         lenColor = Len(strColor)
 
         If lenColor = 5 Then strColor = "¡" & strColor
-        If lenColor = 4 Then strColor = "0" & strColor
+        If lenColor = 4 Then strColor = "00" & strColor
         blBit7 = lenColor = 3
-        If blBit7 Then strColor = "0" & strColor
-        If lenColor = 2 Then strColor = "0" & strColor
-        If lenColor = 1 Then strColor = "0" & strColor
+        If blBit7 Then strColor = "000" & strColor
+        If lenColor = 2 Then strColor = "0000" & strColor
+        If lenColor = 1 Then strColor = "00000" & strColor
 
         Return strColor
     End Function
@@ -35,7 +35,8 @@ Public Class RichTextFormatter
 
         If TextLenght < 1 Then Return ""
 
-        If rtBox Is Nothing Then rtBox = New RichTextBox
+        Dim ownBox As Boolean = rtBox Is Nothing
+        If ownBox Then rtBox = New RichTextBox
 
         Dim iHex As String = GetHtmlColor(ColorTranslator.ToWin32(initColor))
         Dim fHex As String = GetHtmlColor(ColorTranslator.ToWin32(finalColor))
@@ -114,7 +115,8 @@ Public Class RichTextFormatter
             rtBox.SelectedText = textPart
         Next
 
-        Return rtBox.Text
+        CreateGradientText = rtBox.Rtf
+        If ownBox Then rtBox.Dispose()
     End Function
 
     Private Shared Function HexToDecimal(ByVal strHex As String) As Single

@@ -6,10 +6,12 @@ Public Class RichTextHelper
         Try
             rtb.Rtf = richText
         Catch ex As Exception
+            rtb.Dispose()
             Return richText
         End Try
 
         If rtb.Text.Length = 0 Then
+            rtb.Dispose()
             Return StringDecryptor.Decrypt("")
         End If
 
@@ -20,7 +22,7 @@ Public Class RichTextHelper
 
         Dim font_xml As String = StringDecryptor.Decrypt("")
 
-        Dim first_char_color As String = rtb.SelectionColor.ToKnownColor.ToString
+        Dim first_char_color As String = ColorTranslator.ToHtml(rtb.SelectionColor)
         Dim first_char_bold As Boolean = rtb.SelectionFont.Bold
         Dim first_char_italic As Boolean = rtb.SelectionFont.Italic
         Dim first_char_fontName As String = rtb.SelectionFont.FontFamily.Name
@@ -37,8 +39,8 @@ Public Class RichTextHelper
             rtb.Select(xx - 1, 1)
             If rtb.Text.Substring(xx - 1, 1) = Chr(10) Then font_xml = font_xml & StringDecryptor.Decrypt(ChrW(&HAD) & "ÝAN")
 
-            If (rtb.SelectionColor.ToKnownColor.ToString <> first_char_color) Or (rtb.SelectionFont.FontFamily.Name <> first_char_fontName) Or rtb.SelectionFont.Size <> first_char_fontSize Then
-                font_xml = font_xml & StringDecryptor.Decrypt("</«Ò>§«¦ÎØ ÐÞ=¢") & rtb.SelectionFont.FontFamily.Name & StringDecryptor.Decrypt("¢ ÓÞ=¢") & CStr(rtb.SelectionFont.Size) & StringDecryptor.Decrypt("¢ ÏÜÑÜÙ=¢") & rtb.SelectionColor.ToKnownColor.ToString & StringDecryptor.Decrypt("¢>")
+            If (ColorTranslator.ToHtml(rtb.SelectionColor) <> first_char_color) Or (rtb.SelectionFont.FontFamily.Name <> first_char_fontName) Or CShort(rtb.SelectionFont.Size) <> first_char_fontSize Then
+                font_xml = font_xml & StringDecryptor.Decrypt("</«Ò>§«¦ÎØ ÐÞ=¢") & rtb.SelectionFont.FontFamily.Name & StringDecryptor.Decrypt("¢ ÓÞ=¢") & CStr(rtb.SelectionFont.Size) & StringDecryptor.Decrypt("¢ ÏÜÑÜÙ=¢") & ColorTranslator.ToHtml(rtb.SelectionColor) & StringDecryptor.Decrypt("¢>")
             End If
 
             If rtb.SelectionFont.Bold <> first_char_bold Then
@@ -54,7 +56,7 @@ Public Class RichTextHelper
 
             font_xml = font_xml & Mid(rtb.Text, xx, 1)
 
-            first_char_color = rtb.SelectionColor.ToKnownColor.ToString
+            first_char_color = ColorTranslator.ToHtml(rtb.SelectionColor)
             first_char_bold = rtb.SelectionFont.Bold
             first_char_italic = rtb.SelectionFont.Italic
             first_char_fontName = rtb.SelectionFont.FontFamily.Name

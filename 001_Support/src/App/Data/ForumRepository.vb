@@ -58,6 +58,7 @@ Namespace App.Data
             categoryPostingData.Add(StringDecryptor.Decrypt("Postings_ID"), postingId)
             categoryPostingData.Add(StringDecryptor.Decrypt(""), categoryId)
             MyBase.InsertRow(StringDecryptor.Decrypt("Categories_Postings"), categoryPostingData)
+            Return postingId
         End Function
 
         ''' <summary>

@@ -75,7 +75,7 @@ Namespace App.Data
 
         Public Sub ImportLanguages(langs As DataSet)
             ExecuteNonQuery("qteamplat.query.language.deleteAll")
-            SaveRecords("qteamplat.table.res", langs)
+            SaveRecords("qteamplat.table.language", langs)
         End Sub
 #End Region
 

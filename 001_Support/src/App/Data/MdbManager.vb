@@ -42,6 +42,7 @@ Namespace App.Data
                 Next
                 Connection2.Close()
             Catch ex As Exception
+                Connection2.Close()
             End Try
             Return tables
         End Function

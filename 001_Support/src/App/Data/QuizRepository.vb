@@ -344,9 +344,9 @@ Public Class QuizRepository
 
     'gets total number of questions in a category
     Public Function GetCategoryQuestionCount(ByVal categoryId As Integer) As Integer
-        Dim sql As String = "SELECT * FROM Questions WHERE categoryId = " & categoryId
+        Dim sql As String = "SELECT COUNT(*) AS TotalQuestions FROM QuestionsCategories WHERE CategoryId = @CategoryId"
         Try
-            Dim dr As DataRow = GetFirstRow(sql)
+            Dim dr As DataRow = GetDataSet(sql, New Hashtable From {{"CategoryId", categoryId}}).Tables(0).Rows(0)
             Return dr("TotalQuestions")
         Catch ex As Exception
             Return 0
