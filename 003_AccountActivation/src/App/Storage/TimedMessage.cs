@@ -5,6 +5,7 @@ using System.Windows.Forms;
 namespace App.Storage {
 	class TimedMessage : Form {
 		int milliSecondCount;
+		int startTick;
 		int closeCondition;
 		Label lblStatus;
 		Timer timer;
@@ -18,7 +19,7 @@ namespace App.Storage {
 		}
 
 		private void HandleTimerTick(object sender, EventArgs e) {
-			milliSecondCount += timer.Interval;
+			milliSecondCount = Environment.TickCount - startTick;
 			if(milliSecondCount >= closeCondition) {
 				this.Close();
 			}
@@ -34,6 +35,7 @@ namespace App.Storage {
 		private void index_Load(object sender, EventArgs e) {
 			if(closeCondition > 0) {
 				milliSecondCount = 0;
+				startTick = Environment.TickCount;
 				timer.Interval = 10;
 				timer.Enabled = true;
 			}
