@@ -352,6 +352,7 @@ namespace Licensing
 			Process process = new Process();
 			process.StartInfo.FileName = folderPath;
 			process.Start();
+			process.Dispose();
 		}
 
 		public void OpenDataFolder()
@@ -414,6 +415,7 @@ namespace Licensing
             {
                 color = colorDialog.Color;
             }
+            colorDialog.Dispose();
             return color;
 		}
 		
@@ -501,7 +503,7 @@ namespace Licensing
 		public string ShowSaveFileDialog(string defaultFilename, string filter)
 		{
 			SaveFileDialog saveFileDialog = new SaveFileDialog();
-			saveFileDialog.DefaultExt = defaultFilename;
+			saveFileDialog.FileName = defaultFilename;
 			saveFileDialog.Filter = filter;
 			if (saveFileDialog.ShowDialog() != System.Windows.Forms.DialogResult.OK)
 			{
@@ -532,30 +534,32 @@ namespace Licensing
 
 		private string[] SelectFiles(string defaultExtension, string filter, bool multiSelect)
         {
-            OpenFileDialog openFileDialog = new OpenFileDialog();
-            OpenFileDialog openFileDialog2 = openFileDialog;
-            openFileDialog2.DefaultExt = defaultExtension;
-            openFileDialog2.Filter = filter;
-            openFileDialog2.Multiselect = multiSelect;
-            if (openFileDialog.ShowDialog() != System.Windows.Forms.DialogResult.OK)
+            using (OpenFileDialog openFileDialog = new OpenFileDialog())
             {
+                OpenFileDialog openFileDialog2 = openFileDialog;
+                openFileDialog2.DefaultExt = defaultExtension;
+                openFileDialog2.Filter = filter;
+                openFileDialog2.Multiselect = multiSelect;
+                if (openFileDialog.ShowDialog() != System.Windows.Forms.DialogResult.OK)
+                {
+                    if (multiSelect)
+                    {
+                        return new string[0];
+                    }
+                    return new string[1]
+                    {
+                        ""
+                    };
+                }
                 if (multiSelect)
                 {
-                    return new string[0];
+                    return openFileDialog.FileNames;
                 }
                 return new string[1]
                 {
-                    ""
+                    openFileDialog.FileName
                 };
             }
-            if (multiSelect)
-            {
-                return openFileDialog.FileNames;
-            }
-            return new string[1]
-            {
-                openFileDialog.FileName
-            };
 		}
 
 		public string SelectFolder(string description)
@@ -1029,7 +1033,7 @@ namespace Licensing
                 }
                 num++;
             }
-            return 0;
+            return -1;
 		}
 
 		public int GetFirstRowId(Windows.DataGridView grid)
