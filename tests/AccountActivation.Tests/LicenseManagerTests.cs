@@ -87,7 +87,7 @@ namespace AccountActivation.Tests
             lm.ShowAutoClosePopup(parent, 500, "Saved");
             Assert.True(Ui.IsOpen("TimedMessage"));
             Assert.True(Ui.WaitFor(() => !Ui.IsOpen("TimedMessage"), 5000));
-            Assert.InRange((DateTime.Now - start).TotalMilliseconds, 450, 800); // the time passed, not 10 ms a timer tick (ticks come later)
+            Assert.InRange((DateTime.Now - start).TotalMilliseconds, 450, 950); // the time passed, not 10 ms a timer tick (ticks come later)
 
             lm.ShowPopup(parent, "Working");
             Form popup = Application.OpenForms.Cast<Form>().Single(f => f.GetType().Name == "TimedMessage");

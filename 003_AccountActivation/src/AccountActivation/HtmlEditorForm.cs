@@ -32,6 +32,7 @@ namespace AccountActivation
         /// </summary>
         public void LoadDocument()
         {
+            wb.Url = new Uri("about:blank");
             while (wb.ReadyState != WebBrowserReadyState.Complete)
                 Application.DoEvents();
         }

@@ -534,32 +534,30 @@ namespace Licensing
 
 		private string[] SelectFiles(string defaultExtension, string filter, bool multiSelect)
         {
-            using (OpenFileDialog openFileDialog = new OpenFileDialog())
+            OpenFileDialog openFileDialog = new OpenFileDialog();
+            OpenFileDialog openFileDialog2 = openFileDialog;
+            openFileDialog2.DefaultExt = defaultExtension;
+            openFileDialog2.Filter = filter;
+            openFileDialog2.Multiselect = multiSelect;
+            if (openFileDialog.ShowDialog() != System.Windows.Forms.DialogResult.OK)
             {
-                OpenFileDialog openFileDialog2 = openFileDialog;
-                openFileDialog2.DefaultExt = defaultExtension;
-                openFileDialog2.Filter = filter;
-                openFileDialog2.Multiselect = multiSelect;
-                if (openFileDialog.ShowDialog() != System.Windows.Forms.DialogResult.OK)
-                {
-                    if (multiSelect)
-                    {
-                        return new string[0];
-                    }
-                    return new string[1]
-                    {
-                        ""
-                    };
-                }
                 if (multiSelect)
                 {
-                    return openFileDialog.FileNames;
+                    return new string[0];
                 }
                 return new string[1]
                 {
-                    openFileDialog.FileName
+                    ""
                 };
             }
+            if (multiSelect)
+            {
+                return openFileDialog.FileNames;
+            }
+            return new string[1]
+            {
+                openFileDialog.FileName
+            };
 		}
 
 		public string SelectFolder(string description)
