@@ -352,6 +352,7 @@ namespace Licensing
 			Process process = new Process();
 			process.StartInfo.FileName = folderPath;
 			process.Start();
+			process.Dispose();
 		}
 
 		public void OpenDataFolder()
@@ -414,6 +415,7 @@ namespace Licensing
             {
                 color = colorDialog.Color;
             }
+            colorDialog.Dispose();
             return color;
 		}
 		
@@ -501,7 +503,7 @@ namespace Licensing
 		public string ShowSaveFileDialog(string defaultFilename, string filter)
 		{
 			SaveFileDialog saveFileDialog = new SaveFileDialog();
-			saveFileDialog.DefaultExt = defaultFilename;
+			saveFileDialog.FileName = defaultFilename;
 			saveFileDialog.Filter = filter;
 			if (saveFileDialog.ShowDialog() != System.Windows.Forms.DialogResult.OK)
 			{
@@ -1029,7 +1031,7 @@ namespace Licensing
                 }
                 num++;
             }
-            return 0;
+            return -1;
 		}
 
 		public int GetFirstRowId(Windows.DataGridView grid)
