@@ -90,7 +90,7 @@ namespace Shareable
                     if (delegateMethodParamsCount > 4)
                     {
                         for (int i = 4; i < delegateMethodParamsCount; i++)
-                            ilGen.Emit(OpCodes.Ldarg_S, i);
+                            ilGen.Emit(OpCodes.Ldarg_S, (byte)i);
                     }
                     ilGen.Emit(isStubVirtual ? OpCodes.Callvirt : OpCodes.Call, targetMethod);
                     ilGen.Emit(OpCodes.Ret);

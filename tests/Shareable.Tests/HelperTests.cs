@@ -1,6 +1,7 @@
 using System;
 using System.Collections;
 using System.IO;
+using System.Linq;
 using System.Web;
 using Shareable.domain;
 using Xunit;
@@ -18,8 +19,9 @@ namespace Shareable.Tests
             PageBar.initPage(25, 10, 5, out totalPages, out startNum, out endNum);
             Assert.Equal(new[] { 3, 25, 25 }, new[] { totalPages, startNum, endNum });
 
-            var paging = new CMPaging<int>(new int[25], 9, 10);
+            var paging = new CMPaging<int>(Enumerable.Range(1, 25).ToArray(), 9, 10);
             Assert.Equal(new[] { 3, 3, 21, 25 }, new[] { paging.getNumPages(), paging.getCurrentPage(), paging.getNumStart(), paging.getNumEnd() });
+            Assert.Equal(new[] { 21, 22, 23, 24, 25 }, paging.getItems());
         }
 
         [Fact]

@@ -50,7 +50,7 @@ namespace Shareable.Tests
             service.reloadSiteId(second);
             Assert.Equal("Old", service.getTextBySiteIdAndKey(second, "title"));
             Assert.Equal("See you", service.getTextBySiteIdAndKey(second, "footer"));
-            service.copySiteItems(first, second, true);
+            Assert.True(service.copySiteItems(first, second, true));
             Assert.Equal("Welcome", service.getSiteItemBySiteIdAndKey(second, "title").getText());
 
             site.setId(first);
@@ -78,6 +78,17 @@ namespace Shareable.Tests
             ban.setMessage("flood");
             Assert.True(dao.updateBan(ban));
             Assert.Equal("flood", dao.getBanById(ban.getId()).getMessage());
+        }
+
+        [Fact]
+        public void LogsAreStoredAndRead()
+        {
+            var logs = new Shareable.sqlite.LogDaoSQLite(createDatabase(), "sqlite");
+            var log = new Log();
+            log.setTitle("started");
+            log.setCreatedDate(DateTime.Today);
+            int id = logs.addLog(log);
+            Assert.Equal("started", logs.getLog(id).getTitle());
         }
 
         [Fact]

@@ -75,14 +75,14 @@ namespace Shareable.dao
             return "(" + colParameters.Trim().TrimStart('(').TrimEnd(')') + ")";
         }
 
-        protected DataRow[] getRowsBySqlString(string sql)
+        protected DataRow[] getRowsBySqlString(string sql, params object[] values)
         {
-            return query(sql, new object[0]);
+            return query(sql, values);
         }
 
-        protected int executeSQL(string sql)
+        protected int executeSQL(string sql, params object[] values)
         {
-            return execute(sql, new object[0]);
+            return execute(sql, values);
         }
 
         /// <summary>

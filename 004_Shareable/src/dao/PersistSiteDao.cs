@@ -62,10 +62,10 @@ namespace Shareable.dao
 
 
 
-        private SiteItem[] readSiteItems(string sqlString)
+        private SiteItem[] readSiteItems(string sqlString, params object[] values)
         {
 
-            DataRow[] rows = getRowsBySqlString(sqlString);
+            DataRow[] rows = getRowsBySqlString(sqlString, values);
             List<SiteItem> siteItems = new List<SiteItem>() { };
             DataRow[] _RowCollection = rows;
             int _Index = 0;
@@ -84,15 +84,15 @@ namespace Shareable.dao
 
         public void deleteSiteItem(int siteId, string key)
         {
-            String query = "delete  from `tblsiteitem`" + " where " + "`siteId`" + " ='" + siteId.ToString() + "' and " + "`key`" + " ='" + escapeSqlText(key) + "'";
-            executeSQL(query);
+            String query = "delete  from `tblsiteitem`" + " where " + "`siteId`" + " = @p0 and " + "`key`" + " = @p1";
+            executeSQL(query, siteId, key);
 
         }
 
         public SiteItem readSiteItem(int siteId, string key)
         {
-            String sqlString = "select * from " + "`tblsiteitem`".Replace("`", "") + " where " + "`siteId`" + " ='" + siteId.ToString() + "' and " + "`key`" + " ='" + escapeSqlText(key) + "'";
-            SiteItem[] SiteItems = readSiteItems(sqlString);
+            String sqlString = "select * from " + "`tblsiteitem`".Replace("`", "") + " where " + "`siteId`" + " = @p0 and " + "`key`" + " = @p1";
+            SiteItem[] SiteItems = readSiteItems(sqlString, siteId, key);
              SiteItem SiteItem = null;
             bool condition1 = SiteItems.Length == 1;
             if (condition1)

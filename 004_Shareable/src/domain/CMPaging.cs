@@ -1,4 +1,5 @@
 using System;
+using System.Linq;
 
 namespace Shareable.domain {
     /// <summary>
@@ -29,7 +30,7 @@ namespace Shareable.domain {
                 numEnd = totalCount;
             }
 
-            this.setItems(items);
+            this.setItems(items.Skip(numStart - 1).Take(numEnd - numStart + 1).ToArray());
             this.setTotalCount(totalCount);
             this.setNumPerPage(numPerPage);
             this.setNumEnd(numEnd);

@@ -60,6 +60,7 @@ namespace Shareable.service {
             foreach (var siteItem in siteItems) {
                 try {
                     this.addSiteItem(newSiteId, siteItem.getKey(), siteItem.getText());
+                    result = true;
                 } catch {
                 }
             }
