@@ -21,11 +21,6 @@ namespace Shareable.dao
             initConnection(connectionString, connectionType);
         }
 
-        static String escapeSqlText(String text)
-        {
-            return text == null ? text : text.Replace("'", "''");
-        }
-
         Dictionary<String, object> valuesForSqlInsertSiteItem(SiteItem siteItem)
         {
             var values = new Dictionary<String, object>();
