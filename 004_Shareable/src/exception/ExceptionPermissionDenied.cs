@@ -1,12 +1,11 @@
 using System;
-using ralbefen;
 
 namespace Shareable.exception
 {
     public class ExceptionPermissionDenied : Exception
     {
         public ExceptionPermissionDenied() :
-            this(al.lx("")) { }
+            this(StringDecoder.Decode("")) { }
 
         public ExceptionPermissionDenied(string message) :
             base(message) { }
