@@ -5,8 +5,6 @@ using System.Data;
 using Microsoft.VisualBasic.CompilerServices;
 
 
-using Shareable.dao;
-
 namespace Shareable.dao
 {
     class PersistSiteDao : AbstractDao
@@ -49,9 +47,7 @@ namespace Shareable.dao
         public SiteItem[] readSiteItems()
         {
             String sqlString = "select * from " + "`tblsiteitem`".Replace("`", "") + "";
-            SiteItem[] siteItems = readSiteItems(sqlString);
-
-            return siteItems;
+            return readSiteItems(sqlString);
         }
 
 
@@ -62,15 +58,14 @@ namespace Shareable.dao
 
             DataRow[] rows = getRowsBySqlString(sqlString, values);
             List<SiteItem> siteItems = new List<SiteItem>() { };
-            DataRow[] _RowCollection = rows;
-            int _Index = 0;
+            int index = 0;
             DataRow row;
 
-            while (_Index < _RowCollection.Length)
+            while (index < rows.Length)
             {
-                row = _RowCollection[_Index];
+                row = rows[index];
                 siteItems.Add(dataRowToSiteItem(row));
-                _Index += 1;
+                index += 1;
 
             }
             return siteItems.ToArray();
@@ -87,42 +82,40 @@ namespace Shareable.dao
         public SiteItem readSiteItem(int siteId, string key)
         {
             String sqlString = "select * from " + "`tblsiteitem`".Replace("`", "") + " where " + "`siteId`" + " = @p0 and " + "`key`" + " = @p1";
-            SiteItem[] SiteItems = readSiteItems(sqlString, siteId, key);
-             SiteItem SiteItem = null;
-            bool condition1 = SiteItems.Length == 1;
-            if (condition1)
+            SiteItem[] siteItems = readSiteItems(sqlString, siteId, key);
+            SiteItem siteItem = null;
+            bool found = siteItems.Length == 1;
+            if (found)
             {
-                SiteItem = SiteItems[0];
+                siteItem = siteItems[0];
             }
-            return SiteItem;
+            return siteItem;
         }
         public SiteItem readSiteItem(int siteItemId)
         {
             String sqlString = "select * from " + "`tblsiteitem`".Replace("`", "") + " where " + "`id`" + " =" + siteItemId.ToString();
-            SiteItem[] SiteItems = readSiteItems(sqlString);
-             SiteItem SiteItem = null;
-            bool condition1 = SiteItems.Length == 1;
-            if (condition1)
+            SiteItem[] siteItems = readSiteItems(sqlString);
+            SiteItem siteItem = null;
+            bool found = siteItems.Length == 1;
+            if (found)
             {
-                SiteItem = SiteItems[0];
+                siteItem = siteItems[0];
             }
-            return SiteItem;
+            return siteItem;
         }
 
         public SiteItem[] readSiteItems(int[] siteItemIds)
         {
             String ids = String.Join(",", Methods.convertToStringArray(siteItemIds));
             String sqlString = "select * from " + "`tblsiteitem`".Replace("`", "") + " where " + "id" + " in (" +ids+ ")";
-            SiteItem[] SiteItems = readSiteItems(sqlString);
-            return SiteItems;
+            return readSiteItems(sqlString);
         }
 
         public SiteItem[] readSiteItemsBySiteIds(int[] siteIds)
         {
             String ids = String.Join(",", Methods.convertToStringArray(siteIds));
             String sqlString = "select * from " + "`tblsiteitem`".Replace("`", "") + " where " + "siteId" + " in (" +ids+ ")";
-            SiteItem[] SiteItems = readSiteItems(sqlString);
-            return SiteItems;
+            return readSiteItems(sqlString);
 
         }
 
@@ -155,23 +148,19 @@ namespace Shareable.dao
 
         public int addSiteItem(SiteItem siteItem)
         {
-            String query = tableNameSafe;
-
-            return addSQLRecord(query, valuesForSqlInsertSiteItem(siteItem));
+            return addSQLRecord(tableNameSafe, valuesForSqlInsertSiteItem(siteItem));
         }
 
         public int[] addSiteItems(SiteItem[] siteItems)
         {
             List<Dictionary<String, object>> values = new List<Dictionary<String, object>>() { };
-            for (int i = 0, loopTo = siteItems.Length - 1; i <= loopTo; i++)
+            for (int i = 0; i < siteItems.Length; i++)
             {
                 SiteItem siteItem = siteItems[i];
                 values.Add(valuesForSqlInsertSiteItem(siteItem));
             }
-            String query = tableNameSafe;
-            addSQLRecords(query, values.ToArray());
-            int[] ids = new int[0];
-            return ids;
+            addSQLRecords(tableNameSafe, values.ToArray());
+            return new int[0];
 
         }
         Dictionary<String, object> valuesForSqlInsertSite(Site site)
@@ -198,9 +187,7 @@ namespace Shareable.dao
         public Site[] readSites()
         {
             String sqlString = "select * from " + "`tblsite`".Replace("`", "") + "";
-            Site[] sites = readSites(sqlString);
-
-            return sites;
+            return readSites(sqlString);
         }
 
 
@@ -211,15 +198,14 @@ namespace Shareable.dao
 
             DataRow[] rows = getRowsBySqlString(sqlString);
             List<Site> sites = new List<Site>() { };
-            DataRow[] _RowCollection = rows;
-            int _Index = 0;
+            int index = 0;
             DataRow row;
 
-            while (_Index < _RowCollection.Length)
+            while (index < rows.Length)
             {
-                row = _RowCollection[_Index];
+                row = rows[index];
                 sites.Add(dataRowToSite(row));
-                _Index += 1;
+                index += 1;
 
             }
             return sites.ToArray();
@@ -230,9 +216,9 @@ namespace Shareable.dao
         {
             String sqlString = "select * from " + "`tblsite`".Replace("`", "") + " where " + "`id`" + " =" + siteId.ToString();
             Site[] sites = readSites(sqlString);
-             Site site = null;
-            bool condition1 = sites.Length == 1;
-            if (condition1)
+            Site site = null;
+            bool found = sites.Length == 1;
+            if (found)
             {
                 site = sites[0];
             }
@@ -243,8 +229,7 @@ namespace Shareable.dao
         {
             String ids = String.Join(",", Methods.convertToStringArray(siteIds));
             String sqlString = "select * from " + "`tblsite`".Replace("`", "") + " where " + "id" + " in (" +ids+ ")";
-            Site[] sites = readSites(sqlString);
-            return sites;
+            return readSites(sqlString);
 
         }
 
@@ -277,23 +262,19 @@ namespace Shareable.dao
 
         public int addSite(Site site)
         {
-            String query = siteTableNameSafe;
-
-            return addSQLRecord(query, valuesForSqlInsertSite(site));
+            return addSQLRecord(siteTableNameSafe, valuesForSqlInsertSite(site));
         }
 
         public int[] addSites(Site[] sites)
         {
             List<Dictionary<String, object>> values = new List<Dictionary<String, object>>() { };
-            for (int i = 0, loopTo = sites.Length - 1; i <= loopTo; i++)
+            for (int i = 0; i < sites.Length; i++)
             {
                 Site site = sites[i];
                 values.Add(valuesForSqlInsertSite(site));
             }
-            String query = siteTableNameSafe;
-            addSQLRecords(query, values.ToArray());
-            int[] ids = new int[0];
-            return ids;
+            addSQLRecords(siteTableNameSafe, values.ToArray());
+            return new int[0];
 
         }
     }
