@@ -46,7 +46,7 @@ namespace Shareable.dao
         }
         public SiteItem[] readSiteItems()
         {
-            String sqlString = "select * from " + "`tblsiteitem`".Replace("`", "") + "";
+            String sqlString = "select * from " + tableNameSafe;
             return readSiteItems(sqlString);
         }
 
@@ -81,7 +81,7 @@ namespace Shareable.dao
 
         public SiteItem readSiteItem(int siteId, string key)
         {
-            String sqlString = "select * from " + "`tblsiteitem`".Replace("`", "") + " where " + "`siteId`" + " = @p0 and " + "`key`" + " = @p1";
+            String sqlString = "select * from " + tableNameSafe + " where " + "`siteId`" + " = @p0 and " + "`key`" + " = @p1";
             SiteItem[] siteItems = readSiteItems(sqlString, siteId, key);
             SiteItem siteItem = null;
             bool found = siteItems.Length == 1;
@@ -93,7 +93,7 @@ namespace Shareable.dao
         }
         public SiteItem readSiteItem(int siteItemId)
         {
-            String sqlString = "select * from " + "`tblsiteitem`".Replace("`", "") + " where " + "`id`" + " =" + siteItemId.ToString();
+            String sqlString = "select * from " + tableNameSafe + " where " + "`id`" + " =" + siteItemId.ToString();
             SiteItem[] siteItems = readSiteItems(sqlString);
             SiteItem siteItem = null;
             bool found = siteItems.Length == 1;
@@ -107,14 +107,14 @@ namespace Shareable.dao
         public SiteItem[] readSiteItems(int[] siteItemIds)
         {
             String ids = String.Join(",", Methods.convertToStringArray(siteItemIds));
-            String sqlString = "select * from " + "`tblsiteitem`".Replace("`", "") + " where " + "id" + " in (" +ids+ ")";
+            String sqlString = "select * from " + tableNameSafe + " where " + "id" + " in (" +ids+ ")";
             return readSiteItems(sqlString);
         }
 
         public SiteItem[] readSiteItemsBySiteIds(int[] siteIds)
         {
             String ids = String.Join(",", Methods.convertToStringArray(siteIds));
-            String sqlString = "select * from " + "`tblsiteitem`".Replace("`", "") + " where " + "siteId" + " in (" +ids+ ")";
+            String sqlString = "select * from " + tableNameSafe + " where " + "siteId" + " in (" +ids+ ")";
             return readSiteItems(sqlString);
 
         }
@@ -129,7 +129,7 @@ namespace Shareable.dao
           public void deleteSiteItems(int[]  siteItemIds)
         {
             string ids = String.Join(",", Methods.convertToStringArray(siteItemIds));
-            string sqlString = "delete  from " + "`tblsiteitem`".Replace("`", "") + " where " + "id" + " in (" +ids+ ")";
+            string sqlString = "delete  from " + tableNameSafe + " where " + "id" + " in (" +ids+ ")";
             executeSQL(sqlString);
         }
 
@@ -186,7 +186,7 @@ namespace Shareable.dao
         }
         public Site[] readSites()
         {
-            String sqlString = "select * from " + "`tblsite`".Replace("`", "") + "";
+            String sqlString = "select * from " + siteTableNameSafe;
             return readSites(sqlString);
         }
 
@@ -214,7 +214,7 @@ namespace Shareable.dao
 
         public Site readSite(int siteId)
         {
-            String sqlString = "select * from " + "`tblsite`".Replace("`", "") + " where " + "`id`" + " =" + siteId.ToString();
+            String sqlString = "select * from " + siteTableNameSafe + " where " + "`id`" + " =" + siteId.ToString();
             Site[] sites = readSites(sqlString);
             Site site = null;
             bool found = sites.Length == 1;
@@ -228,7 +228,7 @@ namespace Shareable.dao
         public Site[] readSites(int[] siteIds)
         {
             String ids = String.Join(",", Methods.convertToStringArray(siteIds));
-            String sqlString = "select * from " + "`tblsite`".Replace("`", "") + " where " + "id" + " in (" +ids+ ")";
+            String sqlString = "select * from " + siteTableNameSafe + " where " + "id" + " in (" +ids+ ")";
             return readSites(sqlString);
 
         }
@@ -243,7 +243,7 @@ namespace Shareable.dao
           public void deleteSites(int[]  siteIds)
         {
             string ids = String.Join(",", Methods.convertToStringArray(siteIds));
-            string sqlString = "delete  from " + "`tblsite`".Replace("`", "") + " where " + "id" + " in (" +ids+ ")";
+            string sqlString = "delete  from " + siteTableNameSafe + " where " + "id" + " in (" +ids+ ")";
             executeSQL(sqlString);
         }
 
