@@ -153,13 +153,13 @@ namespace Shareable
         private AppSetting[] getAppSettingsBySQLString(string sqlString)
         {
             DataRow[] rows = getRowsBySqlString(sqlString);
-            List<AppSetting> o = new List<AppSetting>();
+            List<AppSetting> appSettings = new List<AppSetting>();
             for (int i = 0; i < rows.Length; i++)
             {
                 DataRow row = rows[i];
-                o.Add(convertToAppSetting(row));
+                appSettings.Add(convertToAppSetting(row));
             }
-            return o.ToArray();
+            return appSettings.ToArray();
         }
 
         public void createTableAppSetting()
@@ -367,13 +367,13 @@ namespace Shareable
 
         private AppVersion[] toAppVersions(DataRow[] rows)
         {
-            List<AppVersion> o = new List<AppVersion>();
+            List<AppVersion> appVersions = new List<AppVersion>();
             for (int i = 0; i < rows.Length; i++)
             {
                 DataRow row = rows[i];
-                o.Add(convertToAppVersion(row));
+                appVersions.Add(convertToAppVersion(row));
             }
-            return o.ToArray();
+            return appVersions.ToArray();
         }
 
         private AppVersion[] toAppVersions(string sqlString)
@@ -567,13 +567,13 @@ namespace Shareable
         private Ban[] getBansBySQLString(string sqlString)
         {
             DataRow[] rows = getRowsBySqlString(sqlString);
-            List<Ban> o = new List<Ban>();
+            List<Ban> bans = new List<Ban>();
             for (int i = 0; i < rows.Length; i++)
             {
                 DataRow row = rows[i];
-                o.Add(convertToBan(row));
+                bans.Add(convertToBan(row));
             }
-            return o.ToArray();
+            return bans.ToArray();
         }
 
         public Boolean deleteAllBans()
