@@ -82,23 +82,20 @@ namespace Shareable
         public AppSetting[] getAllAppSettings()
         {
             string sqlString = "select * from " + TABLE_NAME;
-            AppSetting[] appSettings = getAppSettingsBySQLString(sqlString);
-            return appSettings;
+            return getAppSettingsBySQLString(sqlString);
         }
 
         public AppSetting getAppSettingById(int id)
         {
             string sqlString = "select * from " + TABLE_NAME + " where id = " + id;
-            AppSetting appSetting = this.getAppSettingBySQLString(sqlString);
-            return appSetting;
+            return this.getAppSettingBySQLString(sqlString);
         }
 
         public AppSetting[] getAppSettingsByIds(int[] ids)
         {
             string colParameters = String.Join(", ", Methods.convertToStringArray(ids));
             string sqlString = "select * from " + TABLE_NAME + " where id in ( " + colParameters + " )";
-            AppSetting[] appSettings = getAppSettingsBySQLString(sqlString);
-            return appSettings;
+            return getAppSettingsBySQLString(sqlString);
         }
 
         public void deleteAppSettingsByIds(int[] ids)
@@ -112,8 +109,7 @@ namespace Shareable
         {
             string colParameters = String.Join("', '", escapeSqlValues(applicationNames));
             string sqlString = "select * from " + TABLE_NAME + " where application_name in ( '" + colParameters + "' )";
-            AppSetting[] appSettings = getAppSettingsBySQLString(sqlString);
-            return appSettings;
+            return getAppSettingsBySQLString(sqlString);
         }
 
         public void deleteAppSettingsByApplicationNames(string[] applicationNames)
@@ -127,8 +123,7 @@ namespace Shareable
         {
             string colParameters = String.Join("', '", escapeSqlValues(codes));
             string sqlString = "select * from " + TABLE_NAME + " where code in ( '" + colParameters + "' )";
-            AppSetting[] appSettings = getAppSettingsBySQLString(sqlString);
-            return appSettings;
+            return getAppSettingsBySQLString(sqlString);
         }
 
         public void deleteAppSettingsByCodes(string[] codes)
@@ -226,8 +221,7 @@ namespace Shareable
                                         + "  ('%'||'keywords'||'%')";
 
             sqlString = sqlString.Replace("keywords", keywords);
-            AppSetting[] appSettings = getAppSettingsBySQLString(sqlString);
-            return appSettings;
+            return getAppSettingsBySQLString(sqlString);
         }
         private Dictionary<string, object> convertToDictionary(AppVersion appVersion)
         {
@@ -295,14 +289,12 @@ namespace Shareable
 
         public AppVersion[] getAllAppVersions()
         {
-            AppVersion[] appVersions = toAppVersions(getAllRowsByTableName(TABLE_NAME_APP_VERSION));
-            return appVersions;
+            return toAppVersions(getAllRowsByTableName(TABLE_NAME_APP_VERSION));
         }
 
         public AppVersion getAppVersionById(int id)
         {
-            AppVersion appVersion = convertToAppVersion(getRowByPK("id", TABLE_NAME_APP_VERSION, id));
-            return appVersion;
+            return convertToAppVersion(getRowByPK("id", TABLE_NAME_APP_VERSION, id));
         }
 
         public Boolean updateAppVersion(AppVersion appVersion)
@@ -322,35 +314,30 @@ namespace Shareable
         public AppVersion[] getAppVersionsByIds(int[] ids)
         {
             string colParameters = String.Join(", ", Methods.convertToStringArray(ids));
-            AppVersion[] appVersions = toAppVersions(getRowsByColNameAndParameters("id", TABLE_NAME_APP_VERSION, colParameters, " order by order_no asc"));
-            return appVersions;
+            return toAppVersions(getRowsByColNameAndParameters("id", TABLE_NAME_APP_VERSION, colParameters, " order by order_no asc"));
         }
 
         public int deleteAppVersionsByIds(int[] ids)
         {
             string colParameters = String.Join(", ", Methods.convertToStringArray(ids));
-            int deleted = deleteRowsByColNameAndParameters("id", TABLE_NAME_APP_VERSION, colParameters);
-            return deleted;
+            return deleteRowsByColNameAndParameters("id", TABLE_NAME_APP_VERSION, colParameters);
         }
 
         public AppVersion[] getAppVersionsByApplicationNames(string[] applicationNames)
         {
             string colParameters = "( '" + String.Join("', '", escapeSqlValues(applicationNames)) + "' )";
-            AppVersion[] appVersions = toAppVersions(getRowsByColNameAndParameters("application_name", TABLE_NAME_APP_VERSION, colParameters, " order by order_no asc"));
-            return appVersions;
+            return toAppVersions(getRowsByColNameAndParameters("application_name", TABLE_NAME_APP_VERSION, colParameters, " order by order_no asc"));
         }
 
         public int deleteAppVersionsByApplicationNames(string[] applicationNames)
         {
             string colParameters = "( '" + String.Join("', '", escapeSqlValues(applicationNames)) + "' )";
-            int deleted = deleteRowsByColNameAndParameters("application_name", TABLE_NAME_APP_VERSION, colParameters);
-            return deleted;
+            return deleteRowsByColNameAndParameters("application_name", TABLE_NAME_APP_VERSION, colParameters);
         }
 
         public AppVersion[] getAppVersionsByHidden(Boolean hidden)
         {
-            AppVersion[] appVersions = toAppVersions(getRowsByColumnName("hidden", TABLE_NAME_APP_VERSION, hidden));
-            return appVersions;
+            return toAppVersions(getRowsByColumnName("hidden", TABLE_NAME_APP_VERSION, hidden));
         }
 
         private AppVersion toAppVersion(string sqlString)
@@ -378,8 +365,7 @@ namespace Shareable
 
         private AppVersion[] toAppVersions(string sqlString)
         {
-            AppVersion[] appVersions = toAppVersions(getRowsBySqlString(sqlString));
-            return appVersions;
+            return toAppVersions(getRowsBySqlString(sqlString));
         }
 
         public Boolean deleteAllAppVersions()
@@ -439,8 +425,7 @@ namespace Shareable
                                           + "  ('%'||'keywords'||'%')";
 
             sqlString = sqlString.Replace("keywords", keywords);
-            AppVersion[] appVersions = toAppVersions(sqlString);
-            return appVersions;
+            return toAppVersions(sqlString);
         }
         private Dictionary<string, object> convertToDictionary(Ban ban)
         {
@@ -469,23 +454,20 @@ namespace Shareable
         public Ban[] getAllBans()
         {
             string sqlString = "select * from " + TABLE_NAME_BAN;
-            Ban[] bans = getBansBySQLString(sqlString);
-            return bans;
+            return getBansBySQLString(sqlString);
         }
 
         public Ban getBanById(int id)
         {
             string sqlString = "select * from " + TABLE_NAME_BAN + " where id = " + id;
-            Ban ban = this.getBanBySQLString(sqlString);
-            return ban;
+            return this.getBanBySQLString(sqlString);
         }
 
         public Ban[] getBansByIds(int[] ids)
         {
             string colParameters = String.Join(", ", Methods.convertToStringArray(ids));
             string sqlString = "select * from " + TABLE_NAME_BAN + " where id in ( " + colParameters + " )";
-            Ban[] bans = getBansBySQLString(sqlString);
-            return bans;
+            return getBansBySQLString(sqlString);
         }
 
         public Boolean deleteBansByIds(int[] ids)
@@ -508,8 +490,7 @@ namespace Shareable
         {
             string colParameters = String.Join("', '", escapeSqlValues(ipAddresss));
             string sqlString = "select * from " + TABLE_NAME_BAN + " where ip_address in ( '" + colParameters + "' )";
-            Ban[] bans = getBansBySQLString(sqlString);
-            return bans;
+            return getBansBySQLString(sqlString);
         }
 
         public Boolean deleteBansByIpAddresss(string[] ipAddresss)
@@ -532,8 +513,7 @@ namespace Shareable
         {
             string colParameters = String.Join("', '", escapeSqlValues(usernames));
             string sqlString = "select * from " + TABLE_NAME_BAN + " where username in ( '" + colParameters + "' )";
-            Ban[] bans = getBansBySQLString(sqlString);
-            return bans;
+            return getBansBySQLString(sqlString);
         }
 
         public Boolean deleteBansByUsernames(string[] usernames)
@@ -644,8 +624,7 @@ namespace Shareable
                                           + "  ('%'||'keywords'||'%')";
 
             sqlString = sqlString.Replace("keywords", keywords);
-            Ban[] bans = getBansBySQLString(sqlString);
-            return bans;
+            return getBansBySQLString(sqlString);
         }
     }
 }
