@@ -148,9 +148,7 @@ namespace Shareable.sqlite
         list.Add(toLog(row));
       }
 
-      var results = list.ToArray();
-      
-      return results;
+      return list.ToArray();
     }
 
     public void removeAllLogs()
@@ -169,7 +167,7 @@ namespace Shareable.sqlite
 
     public int addLog(Log log)
     {
-      return addSQLRecord("app_log", this.toDictionary(log));
+      return addSQLRecord(TableName, this.toDictionary(log));
     }
 
     public int[] addLogs(Log[] logs)
@@ -181,7 +179,7 @@ namespace Shareable.sqlite
         list.Add(this.toDictionary(log));
       }
       
-      addSQLRecords("app_log", list.ToArray());
+      addSQLRecords(TableName, list.ToArray());
       
       return new int[0];
     }
@@ -202,9 +200,7 @@ namespace Shareable.sqlite
       keywords = keywords.Replace("'", "''");
       sqlString = sqlString.Replace("searchString", keywords);
 
-      var results = query(sqlString);
-
-      return results;
+      return query(sqlString);
     }
     
     public LogDaoSQLite(string connectionString, string connectionType) {
