@@ -4,8 +4,7 @@ namespace Shareable
 	{
 		public static string left(string param, int length)
 		{
-			string returnVal = param.Substring(0, length);
-			return returnVal;
+			return param.Substring(0, length);
 		}
 		public static string replace(string param, string oldText, string newText)
 		{
@@ -13,18 +12,15 @@ namespace Shareable
 		}
 		public static string right(string param, int length)
 		{
-			string returnVal = param.Substring(param.Length - length, length);
-			return returnVal;
+			return param.Substring(param.Length - length, length);
 		}
 		public static string mid(string param, int startIndex, int length)
 		{
-			string returnVal = param.Substring(startIndex, length);
-			return returnVal;
+			return param.Substring(startIndex, length);
 		}
         public static string mid(string param, int startIndex)
         {
-            string returnVal = param.Substring(startIndex);
-            return returnVal;
+            return param.Substring(startIndex);
         }
 	}
 }

@@ -17,8 +17,7 @@ namespace Shareable
 
         public static void closeMsgBoxAndReload()
         {
-            string scr = "";
-            HttpContext.Current.Response.Write(scr);
+            HttpContext.Current.Response.Write("");
             HttpContext.Current.Response.End();
         }
         

@@ -76,9 +76,7 @@ namespace Shareable.service {
             siteItem.setDateCreation(DateTime.Now);
             siteItem.setDateModification(DateTime.Now);
 
-            var result = this.saveSiteItem(siteItem, true);
-
-            return result;
+            return this.saveSiteItem(siteItem, true);
         }
 
         public void deleteSiteItem(int siteItemId) {
