@@ -20,7 +20,7 @@ namespace Shareable.domain {
         public CMPaging(T[] items, int currentPage, int numPerPage) {
 
             var totalCount = items.Length;
-            var numPages = (int)Math.Ceiling((double)((double)totalCount / (double)numPerPage));
+            var numPages = (int)Math.Ceiling((double)totalCount / (double)numPerPage);
             if (numPages < currentPage) {
                 currentPage = numPages;
             }
