@@ -29,8 +29,8 @@ namespace Shareable
                 endNum = totalItems;
             }
 
-            bool resetEndNumToPotential = startNum > totalItems;
-            if (resetEndNumToPotential)
+            bool resetStartNumToLast = startNum > totalItems;
+            if (resetStartNumToLast)
             {
                 startNum = totalItems;
             }
