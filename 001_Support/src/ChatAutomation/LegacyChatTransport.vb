@@ -27,7 +27,7 @@ Public Class LegacyChatTransport
     Public Function GetText(ByRef lastTextLength As Long, ByVal room As String, ByVal autoClear As Integer, ByVal saveLog As Boolean) As String
         Dim edits As List(Of IntPtr) = EditControls(room)
         If edits.Count = 0 Then Return ""
-        Dim length As Integer = WindowTools.xl(edits(0), WM_GETTEXTLENGTH, 0, 0)
+        Dim length As Integer = WindowTools.SendMessage(edits(0), WM_GETTEXTLENGTH, 0, 0)
         If length = lastTextLength Then Return ""
         Dim buffer As New StringBuilder(length + 1)
         SendMessageText(edits(0), WM_GETTEXT, length + 1, buffer)
@@ -55,8 +55,8 @@ Public Class LegacyChatTransport
     End Sub
 
     Protected Shared Sub PressEnter(ByVal hwnd As IntPtr)
-        WindowTools.xl(hwnd, WM_KEYDOWN, VK_RETURN, 0)
-        WindowTools.xl(hwnd, WM_KEYUP, VK_RETURN, 0)
+        WindowTools.SendMessage(hwnd, WM_KEYDOWN, VK_RETURN, 0)
+        WindowTools.SendMessage(hwnd, WM_KEYUP, VK_RETURN, 0)
     End Sub
 
     ' the edit controls of the room window, in window order

@@ -14,7 +14,7 @@ Public Class WebChatTransport
     Public Sub SendText(ByVal room As String, ByVal text As String, ByVal nickReplacement As String)
         Dim roomHwnd As IntPtr = NativeWindowApi.FindWindow(Nothing, room)
         If roomHwnd = IntPtr.Zero OrElse text = "" Then Return
-        WindowTools.yj(roomHwnd)
+        WindowTools.SetForegroundWindow(roomHwnd)
         Clipboard.SetText(text)
         keybd_event(VK_CONTROL, 0, 0, 0)
         keybd_event(VK_V, 0, 0, 0)

@@ -27,7 +27,7 @@ Public Class ActivationForm
 
         Me.ControlBox = False
 
-        WindowTools.yj(Me.Handle)
+        WindowTools.SetForegroundWindow(Me.Handle)
 
         Me.TopMost = True
         Me.Text = AppResources.anl

@@ -211,14 +211,14 @@ Public Class RichTextFormatter
     Public Shared Sub SelectLine(ByRef lineNum As Long, ByRef rtb As RichTextBox)
         With rtb
             ' EM_GETLINECOUNT=186
-            Dim lLineCount As Long = ChatAutomation.WindowTools.xl(.Handle, 186, 0, 0)
+            Dim lLineCount As Long = ChatAutomation.WindowTools.SendMessage(.Handle, 186, 0, 0)
             If lineNum > (lLineCount - 1) Then Exit Sub
             ' EM_LINEINDEX=187
-            Dim lCharacterIndexStart As Long = ChatAutomation.WindowTools.xl(.Handle, 187, CInt(lineNum), 0)
-            Dim lCharacterIndexEnd As Long = ChatAutomation.WindowTools.xl(.Handle, 187, CInt(lineNum + 1), 0)
+            Dim lCharacterIndexStart As Long = ChatAutomation.WindowTools.SendMessage(.Handle, 187, CInt(lineNum), 0)
+            Dim lCharacterIndexEnd As Long = ChatAutomation.WindowTools.SendMessage(.Handle, 187, CInt(lineNum + 1), 0)
             .Focus()
             ' EM_SETSEL=177
-            ChatAutomation.WindowTools.xl(.Handle, 177, CInt(lCharacterIndexStart), CInt(lCharacterIndexEnd))
+            ChatAutomation.WindowTools.SendMessage(.Handle, 177, CInt(lCharacterIndexStart), CInt(lCharacterIndexEnd))
         End With
     End Sub
 
