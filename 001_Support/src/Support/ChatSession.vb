@@ -2,7 +2,7 @@ Namespace Support
 Public Class ChatSession
     'private declarations 
 
-    Dim Mcounter As ChatAutomation.r = Nothing
+    Dim counter As ChatAutomation.Counter = Nothing
 
 End Class
 End Namespace
