@@ -11,7 +11,7 @@ Public Module AppConstants
     Public Const GENERAL_BANK As String = "bank"
 
     'a role as the services compare it
-    Public Function WC(ByVal role As String) As String
+    Public Function NormalizeRole(ByVal role As String) As String
         Return LCase(Trim(role))
     End Function
 

@@ -162,7 +162,7 @@ Namespace ChatAutomation
 
 		Private Function GetRoleRank(role As String) As Integer
 			Dim userRole As Integer = Nothing
-			role = WC(role)
+			role = NormalizeRole(role)
 			Select Case role
 				Case ""
 					userRole = 3
