@@ -417,13 +417,13 @@ Public Class ChatRoomAutomator
         If mapRoomComponent.Count = 0 Then
             Return
         End If
-        mapRoomComponent.Add("", 32946)
-        mapRoomComponent.Add("", 32946)
-        mapRoomComponent.Add("", 32947)
-        mapRoomComponent.Add("", 32947)
-        mapRoomComponent.Add("", 32950)
-        mapRoomComponent.Add("", 32948)
-        mapRoomComponent.Add("", 32898)
+        mapRoomComponent.Add("", MessageIds.MessageIdChat)
+        mapRoomComponent.Add("", MessageIds.MessageIdChat)
+        mapRoomComponent.Add("", MessageIds.MessageIdRoom)
+        mapRoomComponent.Add("", MessageIds.MessageIdRoom)
+        mapRoomComponent.Add("", MessageIds.MessageIdTyping)
+        mapRoomComponent.Add("", MessageIds.MessageIdClick)
+        mapRoomComponent.Add("", MessageIds.MessageIdPaste)
     End Sub
     Public Function FindRoomHandle(ByVal room As String, Optional ByRef hwndSystemListView As Integer = 0) As Long
         If hwndSystemListView <> 0 Then
@@ -722,7 +722,7 @@ Public Class ChatRoomAutomator
 
         For ctr As Integer = 0 To count
             UpdateUserEntry(hwndSystemListView, ctr)
-            PostCommand(CInt(roomHwnd), 32898)
+            PostCommand(CInt(roomHwnd), MessageIds.MessageIdPaste)
         Next
     End Sub
     Private Sub ScanChildWindows(ByVal hwndParent As IntPtr, ByVal level As Long)
@@ -914,11 +914,11 @@ Public Class ChatRoomAutomator
             Next
         End If
         If sendAsUnicode Then
-            NativeWindowApi.SendMessageUnicode(New IntPtr(hwnd), 12UI, New IntPtr(256), New System.Text.StringBuilder(text))
+            NativeWindowApi.SendMessageUnicode(New IntPtr(hwnd), WM_SETTEXT, New IntPtr(256), New System.Text.StringBuilder(text))
         Else
             Select Case handleName
                 Case ""
-                    NativeWindowApi.SendMessageAnsi(New IntPtr(hwnd), 12UI, New IntPtr(256), New System.Text.StringBuilder(text))
+                    NativeWindowApi.SendMessageAnsi(New IntPtr(hwnd), WM_SETTEXT, New IntPtr(256), New System.Text.StringBuilder(text))
                 Case Else
                     SendMessageStringBuilder(New IntPtr(hwnd), WM_SETTEXT, 256, New System.Text.StringBuilder(text))
             End Select
