@@ -268,9 +268,7 @@ Public Class ChatRoomAutomator
 
     End Sub
     Public Function ReadRoomText(room As String) As String
-        Dim text As String
-        text = ReadUserEntry(room, 0)
-        Return text
+        Return ReadUserEntry(room, 0)
     End Function
     Public Sub ApplyUserActivation(room As String, username As String, ByRef activated As Boolean)
         activated = False
@@ -885,10 +883,8 @@ Public Class ChatRoomAutomator
         End If
     End Function
     Public Function ExtractCommand(ByVal userText As String) As String
-        Dim command As String = ""
         Dim parts() As String = Split(userText, "")
-        command = parts(0)
-        Return command
+        Return parts(0)
     End Function
     Public Sub SendUserMessage(ByVal text As String, ByVal username As String, Optional ByVal nickReplacement As String = "")
         Dim [handles](2) As Long
@@ -1169,10 +1165,8 @@ Public Class ChatRoomAutomator
     End Function
     Public Function GetUserFlags(ByVal username As String, ByVal room As String) As Integer
         Dim userIndex As Integer
-        Dim flags As Integer
         userIndex = objSysList.FindItemIndex(CInt(roomSystemListViewHwnd), username)
-        flags = objSysList.GetSubItemCount(roomSystemListViewHwnd, userIndex)
-        Return flags
+        Return objSysList.GetSubItemCount(roomSystemListViewHwnd, userIndex)
     End Function
     Public Function IsUserPresent(ByVal username As String, ByVal syslistViewHwnd As Long) As Boolean
         Return objSysList.ContainsItem(CInt(syslistViewHwnd), username)

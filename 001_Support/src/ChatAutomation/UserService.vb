@@ -155,9 +155,7 @@ Namespace ChatAutomation
 		End Function
 		
 		Public Function GetRank(user As User) As Integer
-			Dim role As String
-			role = user.getRole()
-			Return GetRoleRank(role)
+			Return GetRoleRank(user.getRole())
 		End Function
 
 		Private Function GetRoleRank(role As String) As Integer
@@ -178,18 +176,15 @@ Namespace ChatAutomation
 		End Function
 		
 		Public Function IsRanked(username As String)
-			Dim admin As Boolean = GetRank(username) >= 1
-			Return admin
+			Return GetRank(username) >= 1
 		End Function
 		
 		Public Function IsAdvanced(username As String)
-			Dim auditor As Boolean = GetRank(username) >= 2
-			Return auditor
+			Return GetRank(username) >= 2
 		End Function
 		
 		Public Function IsExpert(username As String)
-			Dim foreignAuditor As Boolean = GetRank(username) >= 3
-			Return foreignAuditor
+			Return GetRank(username) >= 3
 		End Function
 		
 		Public Function isBanned(userList As List(Of String), username As String) As Boolean

@@ -181,13 +181,11 @@ Public Class EditorForm
     End Sub
 
     Private Sub probCopy(ByVal sender As Object, ByVal e As EventArgs)
-        Dim box As RichTextBox = rtfBox
-        box.Copy()
+        rtfBox.Copy()
     End Sub
 
     Private Sub probPaste(ByVal sender As Object, ByVal e As EventArgs)
-        Dim box As RichTextBox = rtfBox
-        box.Paste()
+        rtfBox.Paste()
     End Sub
 
     Private Sub btnCancel_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnCancel.Click
@@ -214,8 +212,7 @@ Public Class EditorForm
         Else
             If Not AppInfo.APP_DEBUG Then
                 If action.Contains("WebBrowser") Then
-                    Dim logText = "UserControl31"
-                    AppUtility.ShowRtfMessage(Me, logText)
+                    AppUtility.ShowRtfMessage(Me, "UserControl31")
                     Exit Sub
                 End If
             End If

@@ -196,8 +196,7 @@ Public Class LanguageEditorForm
             If rtfLanguage.Text.Trim <> "" Then
                 Dim rtfinfo As String
                 If Not AppInfo.bUseDB Then
-                    Dim tieude As String = "الثقلين"
-                    AppUtility.ShowRtfMessage(Me, tieude)
+                    AppUtility.ShowRtfMessage(Me, "الثقلين")
                 Else
                     rtfinfo = rtfLanguage.Rtf.Trim
                     If langId.Contains("؟") Or langId = "" Then

@@ -88,12 +88,10 @@ Public Class AppUtility
     ''' <param name="max">Max range.</param>
     ''' <returns>Integer value.</returns>
     Public Shared Function RandomInt(ByVal min As Integer, ByVal max As Integer) As Integer
-        Dim r As Integer
         Static ra As Random
 
         If ra Is Nothing Then ra = New Random
-        r = ra.Next(min, max)
-        Return r
+        Return ra.Next(min, max)
     End Function
 
     ''' <summary>
@@ -290,13 +288,11 @@ Public Class AppUtility
     ''' <param name="result">String.</param>
     ''' <returns>String array.</returns>
     Public Shared Function SplitByDelimiter(ByVal result As String) As String()
-        Dim s() As String
         Dim valid As Boolean
 
         valid = InStr(result, "íáO") <> 0
         If valid Then
-            s = Split(result, "íáO")
-            Return s
+            Return Split(result, "íáO")
         End If
         Return Nothing
     End Function
@@ -595,10 +591,7 @@ Public Class AppUtility
     End Function
 
     Public Shared Function ToStringList(ByVal stringArray() As String) As List(Of String)
-        Dim list As List(Of String)
-
-        list = New List(Of String)(stringArray)
-        Return list
+        Return New List(Of String)(stringArray)
     End Function
 
     Public Shared Function ListDifference(ByVal originalList As List(Of String), ByVal comparedList As List(Of String)) As List(Of String)

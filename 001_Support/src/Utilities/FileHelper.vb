@@ -108,9 +108,7 @@ Public Class FileHelper
     ' 获取在指定目录中匹配文件掩码的文件名的列表.
     Public Shared Function GetFilesInDirectory(ByVal dirPath As String, Optional ByVal ext As String = "*.*") As System.IO.FileInfo()
         Dim di As New DirectoryInfo(dirPath)
-        Dim fi() As FileInfo = di.GetFiles(ext)
-
-        Return fi
+        Return di.GetFiles(ext)
     End Function
 
     Public Shared Function SearchFilesByExtension(ByVal folder As String, ByVal includeSubFolders As Boolean, ByVal extensions As String) As List(Of System.IO.FileInfo)

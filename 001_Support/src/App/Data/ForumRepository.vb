@@ -138,9 +138,7 @@ Namespace App.Data
         ''' <remarks></remarks>
         Private Function GetCategory(sqlString As String) As CommonClass.domain.Category
             Dim dr As System.Data.DataRow = MyBase.GetFirstRow(sqlString)
-            Dim category As CommonClass.domain.Category
-            category = DirectCast(CategoryFromRow(dr), CommonClass.domain.Category)
-            Return category
+            Return DirectCast(CategoryFromRow(dr), CommonClass.domain.Category)
         End Function
 
         ''' <summary>

@@ -55,12 +55,8 @@ Namespace App.Data
         End Function
 
         Public Function GetLanguageDataSet() As DataSet
-            Dim rtv As DataSet
-
             Dim selectSQL As String = "qteamplat.query.language.selectAll"
-            rtv = GetDataSet(selectSQL)
-
-            Return rtv
+            Return GetDataSet(selectSQL)
         End Function
 
         Public Function GetLanguage(languageId As String) As LanguageEntry
