@@ -183,7 +183,7 @@ Namespace Support
             Dim ds As DataSet = GetDataSet(query)
             Dim exists As Boolean = False
             For Each column As DataColumn In ds.Tables(0).Columns
-                If String.Compare(column.ColumnName.ToString(), columnName, False) = 0 Then
+                If String.Compare(column.ColumnName, columnName, False) = 0 Then
                     exists = True
                     Exit For
                 End If

@@ -78,7 +78,7 @@ Public Class RoomPickerForm
 
             Case Else
                 If paltalkChatService Is Nothing Then
-                    paltalkChatService = New ChatRoomAutomator("Name,Title", CStr(ChatDatabase.ReadValue()))
+                    paltalkChatService = New ChatRoomAutomator("Name,Title", ChatDatabase.ReadValue())
                 End If
 
                 Dim lst = paltalkChatService.ListChatRooms(includePrivateChats).ToArray()

@@ -25,7 +25,7 @@ Namespace App.Data
             Dim data As System.Data.DataSet = MyBase.GetDataSet(sqlString)
             Dim pkExists As Boolean = False
             For Each field As System.Data.DataColumn In data.Tables(0).Columns
-                If field.ColumnName.ToString() = StringDecryptor.Decrypt("ID") Then
+                If field.ColumnName = StringDecryptor.Decrypt("ID") Then
                     pkExists = True
                     Exit For
                 End If
