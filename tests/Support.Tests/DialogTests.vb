@@ -65,7 +65,7 @@ Public Class DialogTests
         ' CategoryPostingService's constructor stops on a hidden query (README): the test makes the service
         ' without it and gives it the ForumRepository that the constructor makes
         Dim service As CategoryPostingService = CType(Runtime.Serialization.FormatterServices.GetUninitializedObject(GetType(CategoryPostingService)), CategoryPostingService)
-        GetType(CategoryPostingService).GetField("centralizeNoteService", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).SetValue(service, forum)
+        GetType(CategoryPostingService).GetField("forumDAO", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).SetValue(service, forum)
         Dim postings As New ListBox()
 
         service.ShowPostingDialog("EditItem", 1, postings, main, service)

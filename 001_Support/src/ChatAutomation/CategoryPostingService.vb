@@ -11,11 +11,11 @@ Namespace ChatAutomation
     ''' </summary>
     Public Class CategoryPostingService
 
-        Private centralizeNoteService As ForumRepository
+        Private forumDAO As ForumRepository
 
         Public Sub New(Optional connectionString As String = "DataConnectionString")
-            Me.centralizeNoteService = New ForumRepository(connectionString)
-            Me.centralizeNoteService.EnsureColumnExists()
+            Me.forumDAO = New ForumRepository(connectionString)
+            Me.forumDAO.EnsureColumnExists()
         End Sub
 
         Public Function AddCategory(ByVal categoryName As String, ByVal categoryDescription As String) As Integer
@@ -29,18 +29,18 @@ Namespace ChatAutomation
             newCategory = New Category()
             newCategory.setDescription(categoryDescription)
             newCategory.setName(categoryName)
-            Return Me.centralizeNoteService.InsertCategory(newCategory)
+            Return Me.forumDAO.InsertCategory(newCategory)
         End Function
 
         Public Function SubmitPosting(ByVal categoryId As Integer, ByVal postingText As String, Optional key As String = "", Optional checkKey As Boolean = False) As Integer
-            Return Me.centralizeNoteService.InsertPosting(categoryId, postingText, key, checkKey)
+            Return Me.forumDAO.InsertPosting(categoryId, postingText, key, checkKey)
         End Function
 
         Public Sub DeleteCategory(ByVal categoryName As String)
             If categoryName = EMPTY_STRING Then
                 Return
             End If
-            Me.centralizeNoteService.DeleteCategoryByName(categoryName)
+            Me.forumDAO.DeleteCategoryByName(categoryName)
         End Sub 'DeleteCategory
 
         Public Sub DeleteCategory(ByVal selectedCategory As Category, Optional deleteAllPostingToo As Boolean = False)
@@ -51,18 +51,18 @@ Namespace ChatAutomation
         End Sub
 
         Public Sub Refresh()
-            Me.centralizeNoteService.ClearCategories()
+            Me.forumDAO.ClearCategories()
         End Sub
 
         Public Function GetCategories(Optional ByVal orderBy As String = "name") As List(Of Category)
-            Return Me.centralizeNoteService.GetCategories(orderBy)
+            Return Me.forumDAO.GetCategories(orderBy)
         End Function
 
         Public Sub RenameCategory(ByVal categoryName As String)
             Dim foundCategory As Category
             foundCategory = Me.FindCategory(categoryName)
             foundCategory.setName(categoryName)
-            Me.centralizeNoteService.UpdateCategory(foundCategory)
+            Me.forumDAO.UpdateCategory(foundCategory)
         End Sub
 
         Public Sub UpdatePosting(ByVal postingId As Integer, ByVal postingText As String, Optional postingKey As String = "", Optional checkKey As Boolean = False)
@@ -74,45 +74,45 @@ Namespace ChatAutomation
         End Sub
 
         Public Sub SavePosting(posting As TextEntry, Optional checkKey As Boolean = False)
-            Me.centralizeNoteService.UpdatePosting(posting, checkKey)
+            Me.forumDAO.UpdatePosting(posting, checkKey)
         End Sub
 
         Public Sub SaveCategory(ByVal selectedCategory As Category)
-            Me.centralizeNoteService.UpdateCategory(selectedCategory)
+            Me.forumDAO.UpdateCategory(selectedCategory)
         End Sub
 
         Public Function FindCategory(ByVal categoryName As String) As Category
-            Return Me.centralizeNoteService.FindCategoryByName(categoryName)
+            Return Me.forumDAO.FindCategoryByName(categoryName)
         End Function
 
         Public Function FindCategory(ByVal categoryId As Integer) As Category
-            Return Me.centralizeNoteService.FindCategoryById(categoryId)
+            Return Me.forumDAO.FindCategoryById(categoryId)
         End Function
 
         Public Function GetPostings(ByVal categoryName As String) As List(Of TextEntry)
-            Return Me.centralizeNoteService.GetPostingsByCategoryName(categoryName)
+            Return Me.forumDAO.GetPostingsByCategoryName(categoryName)
         End Function
 
         Public Function GetPosting(ByVal postingId As Integer) As Object
-            Return Me.centralizeNoteService.FindPostingById(postingId)
+            Return Me.forumDAO.FindPostingById(postingId)
         End Function
 
         Public Function GetPostings(ByVal categoryId As Integer) As List(Of TextEntry)
-            Return Me.centralizeNoteService.GetPostingsByCategoryId(categoryId)
+            Return Me.forumDAO.GetPostingsByCategoryId(categoryId)
         End Function
 
         Public Sub RemoveCategory(ByVal categoryName As String)
             Dim foundCategory As Category
-            foundCategory = Me.centralizeNoteService.FindCategoryByName(categoryName)
+            foundCategory = Me.forumDAO.FindCategoryByName(categoryName)
             Me.RemoveCategory(foundCategory.getId())
         End Sub
 
         Public Sub RemoveCategory(ByVal categoryId As Integer)
-            Me.centralizeNoteService.DeleteCategoryById(categoryId)
+            Me.forumDAO.DeleteCategoryById(categoryId)
         End Sub
 
         Public Sub DeletePosting(ByVal postingId As Integer)
-            Me.centralizeNoteService.DeletePosting(postingId)
+            Me.forumDAO.DeletePosting(postingId)
         End Sub
 
         Public Sub FillPostingList(ByVal categoryId As Integer, ByVal targetListBox As ListBox)

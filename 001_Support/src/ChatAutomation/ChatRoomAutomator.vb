@@ -70,7 +70,7 @@ Public Class ChatRoomAutomator
     Private chatGroupVTDDEVB6 As LegacyChatTransport = Nothing
     Private chatGroupLPDDEVB6 As ModernChatTransport = Nothing
     Private chatGroupDDEVB6 As WebChatTransport = Nothing
-    Private listLoggedVB2008Hwnds As New List(Of String)
+    Private lastUserNames As New List(Of String)
     Private prevUserCount As Integer = 0
     Private roomHandleName As String
 #End Region
@@ -128,9 +128,9 @@ Public Class ChatRoomAutomator
 
     Public Sub JoinRoom(Optional ByVal room As String = "")
         roomTypingHwnd = 0
-        Dim readEnvironment As IntPtr = NativeWindowApi.FindWindow(Nothing, room)
-        If readEnvironment.ToInt32 <> 0 Then
-            GetChildWindowListWithHWND(readEnvironment, listClientHwnds, True)
+        Dim roomHwnd As IntPtr = NativeWindowApi.FindWindow(Nothing, room)
+        If roomHwnd.ToInt32 <> 0 Then
+            GetChildWindowListWithHWND(roomHwnd, listClientHwnds, True)
             Dim lines() As String
             Dim caption As String = ""
             Dim hwnd As Long = 0
@@ -216,7 +216,7 @@ Public Class ChatRoomAutomator
                 Catch ex As Exception
                 End Try
             End If
-            LoadRoomMenuCommands(readEnvironment.ToInt64())
+            LoadRoomMenuCommands(roomHwnd.ToInt64())
         End If
 
     End Sub
@@ -314,16 +314,16 @@ Public Class ChatRoomAutomator
         AppUtility.SleepWithEvents(100)
         PostCommand(roomHwnd, CInt(mapRoomComponent("")))
     End Sub
-    Private Sub drawDrawIcon(ByVal hwnd As Integer)
+    Private Sub ShowAndFocusWindow(ByVal hwnd As Integer)
         ShowWindow(New IntPtr(hwnd), SW_SHOW)
         SetForegroundWindow(hwnd)
     End Sub
     Public Sub GetUserCounts(ByVal room As String, ByRef totalUsers As Integer, ByRef totalOps As Integer, ByRef totalRegs As Integer, Optional ByVal username As String = "", Optional ByRef isOp As Boolean = False)
-        Dim listSysHwnds As ArrayList = GetUserList(room)
+        Dim userList As ArrayList = GetUserList(room)
         Dim user As String
-        totalUsers = listSysHwnds.Count
+        totalUsers = userList.Count
         totalOps = 0
-        For Each user In listSysHwnds
+        For Each user In userList
             If InStr(user, "") <> 0 Then
                 totalOps += 1
                 If LCase(user) = LCase("" & username) Then
@@ -345,8 +345,8 @@ Public Class ChatRoomAutomator
         End Select
     End Function
     Public Function GetUserNames(ByVal room As String, Optional ByRef hwndSystemListView As Integer = 0) As List(Of String)
-        Dim listHwnd As ArrayList = GetUserList(room, hwndSystemListView)
-        Return New List(Of String)(CType(listHwnd.ToArray(GetType(String)), String()))
+        Dim userList As ArrayList = GetUserList(room, hwndSystemListView)
+        Return New List(Of String)(CType(userList.ToArray(GetType(String)), String()))
     End Function
     Public Function GetRoomCaption(ByVal room As String) As String
         Dim caption As String = objSysList.GetItemText(CInt(FindRoomHandle(room)))
@@ -937,11 +937,11 @@ Public Class ChatRoomAutomator
             prevUserCount = count
             userList = GetUserNames(room, hwndSystemListView)
             For Each it As String In userList
-                If Me.listLoggedVB2008Hwnds.Contains(it) = False Then
+                If Me.lastUserNames.Contains(it) = False Then
                     listResult.Add(it)
                 End If
             Next
-            Me.listLoggedVB2008Hwnds = userList
+            Me.lastUserNames = userList
         End If
         Return listResult
     End Function
@@ -1023,7 +1023,7 @@ Public Class ChatRoomAutomator
     End Sub
     Public Function ListChatRooms(Optional ByVal addPMWindows As Boolean = False) As ArrayList
         listRoom = New ArrayList
-        EnumWindows(AddressOf EnumerateProcess, 0)
+        EnumWindows(AddressOf EnumerateWindow, 0)
         Dim rootElement As AutomationElement = AutomationElement.RootElement
         Dim elements As AutomationElementCollection = rootElement.FindAll(TreeScope.Children, Condition.TrueCondition)
         For Each element As Object In elements
@@ -1058,7 +1058,7 @@ Public Class ChatRoomAutomator
         End If
         Return listRoom
     End Function
-    Private Function EnumerateProcess(ByVal hwnd As Integer, ByVal lParam As Integer) As Boolean
+    Private Function EnumerateWindow(ByVal hwnd As Integer, ByVal lParam As Integer) As Boolean
         Dim className As String = ""
         Dim length As Long
         className = Space(256)

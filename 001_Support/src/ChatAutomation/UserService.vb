@@ -145,8 +145,8 @@ Namespace ChatAutomation
 		
 		Public Function GetRank(username As String) As Integer
 			Dim account As User = GetUser(username)
-			Dim isExists As Boolean = account Is Nothing
-			If isExists Then
+			Dim isMissing As Boolean = account Is Nothing
+			If isMissing Then
 				account = New User()
 				account.setUsername(username)
 				account.setRole(DEFAULT_STR)

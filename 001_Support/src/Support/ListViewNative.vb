@@ -25,7 +25,7 @@ Public Class ListViewNative
         Public ColumnsPointer As IntPtr
     End Structure
     Public Shared Function GetItemTexts(ByVal listViewHandle As IntPtr, ByVal itemIndex As Integer) As String()
-        Dim count As Integer = ListViewNative.getItemCount(listViewHandle)
+        Dim count As Integer = ListViewNative.getColumnCount(listViewHandle)
         Dim col As Integer = count - 1
         Dim res(col) As String
         For i = 0 To col
@@ -36,7 +36,7 @@ Public Class ListViewNative
     ''' <summary>
     ''' To get the number of columns of a given ListView
     ''' </summary>
-    Private Shared Function getItemCount(ByVal listViewHandle As IntPtr) As Integer
+    Private Shared Function getColumnCount(ByVal listViewHandle As IntPtr) As Integer
         ' obtain the header control of the ListView
         Dim ipListView As IntPtr = SendMessage(listViewHandle, LVM_GETHEADER, IntPtr.Zero, IntPtr.Zero)
         'The HDM_GETITEMCOUNT message returns the number of columns in the header.

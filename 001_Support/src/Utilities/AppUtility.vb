@@ -11,7 +11,7 @@ Imports ChatAutomation
 Namespace Utilities
 Public Class AppUtility
 
-    Private Shared _postDatas As Dictionary(Of String, Object)
+    Private Shared _savedClipboard As Dictionary(Of String, Object)
 
     Private Declare Function GetTickCount Lib "Kernel32" () As Integer
 
@@ -655,11 +655,11 @@ Public Class AppUtility
     End Sub
 
     Public Shared Sub CaptureClipboard()
-        _postDatas = GetClipboardItems()
+        _savedClipboard = GetClipboardItems()
     End Sub
 
     Public Shared Sub RestoreClipboard()
-        WriteClipboardItems(_postDatas)
+        WriteClipboardItems(_savedClipboard)
 
     End Sub
 

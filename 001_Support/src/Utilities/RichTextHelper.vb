@@ -89,7 +89,7 @@ Public Class RichTextHelper
         '==== 預設值設為全文
         If lngEndPosition = 0 Then lngEndPosition = Len(rtb.Text)
 
-        Dim intLastFontSize As Long = -1
+        Dim intLastColor As Long = -1
 
         For xx As Long = lngStartPosition To lngEndPosition
             rtb.SelectionStart = xx
@@ -122,12 +122,12 @@ Public Class RichTextHelper
                 bolItalic = rtb.SelectionFont.Italic
             End If
 
-            If intLastFontSize <> System.Drawing.ColorTranslator.ToOle(rtb.SelectionColor) Then
-                intLastFontSize = System.Drawing.ColorTranslator.ToOle(rtb.SelectionColor)
-                Dim strPercentage As String = Hex(System.Drawing.ColorTranslator.ToOle(rtb.SelectionColor))
-                strPercentage = New String(CChar("0"), 6 - Len(strPercentage)) & strPercentage
-                strPercentage = Right(strPercentage, 2) & Mid(strPercentage, 3, 2) & Left(strPercentage, 2)
-                fmtString = fmtString & StringDecryptor.Decrypt("<è·Ò§«ÎÌÓ ÐÞ=¢Ä¢ ²¾Ø=¢") & strPercentage & StringDecryptor.Decrypt("¯")
+            If intLastColor <> System.Drawing.ColorTranslator.ToOle(rtb.SelectionColor) Then
+                intLastColor = System.Drawing.ColorTranslator.ToOle(rtb.SelectionColor)
+                Dim strColor As String = Hex(System.Drawing.ColorTranslator.ToOle(rtb.SelectionColor))
+                strColor = New String(CChar("0"), 6 - Len(strColor)) & strColor
+                strColor = Right(strColor, 2) & Mid(strColor, 3, 2) & Left(strColor, 2)
+                fmtString = fmtString & StringDecryptor.Decrypt("<è·Ò§«ÎÌÓ ÐÞ=¢Ä¢ ²¾Ø=¢") & strColor & StringDecryptor.Decrypt("¯")
             End If
             fmtString = fmtString & rtb.SelectedText
 
