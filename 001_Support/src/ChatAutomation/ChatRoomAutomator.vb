@@ -70,7 +70,7 @@ Public Class ChatRoomAutomator
     Private chatGroupVTDDEVB6 As LegacyChatTransport = Nothing
     Private chatGroupLPDDEVB6 As ModernChatTransport = Nothing
     Private chatGroupDDEVB6 As WebChatTransport = Nothing
-    Private listLoggedVB2008Hwnds As New List(Of String)
+    Private lastUserNames As New List(Of String)
     Private prevUserCount As Integer = 0
     Private roomHandleName As String
 #End Region
@@ -128,9 +128,9 @@ Public Class ChatRoomAutomator
 
     Public Sub JoinRoom(Optional ByVal room As String = "")
         roomTypingHwnd = 0
-        Dim readEnvironment As IntPtr = NativeWindowApi.FindWindow(Nothing, room)
-        If readEnvironment.ToInt32 <> 0 Then
-            GetChildWindowListWithHWND(readEnvironment, listClientHwnds, True)
+        Dim roomHwnd As IntPtr = NativeWindowApi.FindWindow(Nothing, room)
+        If roomHwnd.ToInt32 <> 0 Then
+            GetChildWindowListWithHWND(roomHwnd, listClientHwnds, True)
             Dim lines() As String
             Dim caption As String = ""
             Dim hwnd As Long = 0
@@ -216,7 +216,7 @@ Public Class ChatRoomAutomator
                 Catch ex As Exception
                 End Try
             End If
-            LoadRoomMenuCommands(readEnvironment.ToInt64())
+            LoadRoomMenuCommands(roomHwnd.ToInt64())
         End If
 
     End Sub
@@ -268,9 +268,7 @@ Public Class ChatRoomAutomator
 
     End Sub
     Public Function ReadRoomText(room As String) As String
-        Dim text As String
-        text = ReadUserEntry(room, 0)
-        Return text
+        Return ReadUserEntry(room, 0)
     End Function
     Public Sub ApplyUserActivation(room As String, username As String, ByRef activated As Boolean)
         activated = False
@@ -316,16 +314,16 @@ Public Class ChatRoomAutomator
         AppUtility.SleepWithEvents(100)
         PostCommand(roomHwnd, CInt(mapRoomComponent("")))
     End Sub
-    Private Sub drawDrawIcon(ByVal hwnd As Integer)
+    Private Sub ShowAndFocusWindow(ByVal hwnd As Integer)
         ShowWindow(New IntPtr(hwnd), SW_SHOW)
         SetForegroundWindow(hwnd)
     End Sub
     Public Sub GetUserCounts(ByVal room As String, ByRef totalUsers As Integer, ByRef totalOps As Integer, ByRef totalRegs As Integer, Optional ByVal username As String = "", Optional ByRef isOp As Boolean = False)
-        Dim listSysHwnds As ArrayList = GetUserList(room)
+        Dim userList As ArrayList = GetUserList(room)
         Dim user As String
-        totalUsers = listSysHwnds.Count
+        totalUsers = userList.Count
         totalOps = 0
-        For Each user In listSysHwnds
+        For Each user In userList
             If InStr(user, "") <> 0 Then
                 totalOps += 1
                 If LCase(user) = LCase("" & username) Then
@@ -347,8 +345,8 @@ Public Class ChatRoomAutomator
         End Select
     End Function
     Public Function GetUserNames(ByVal room As String, Optional ByRef hwndSystemListView As Integer = 0) As List(Of String)
-        Dim listHwnd As ArrayList = GetUserList(room, hwndSystemListView)
-        Return New List(Of String)(CType(listHwnd.ToArray(GetType(String)), String()))
+        Dim userList As ArrayList = GetUserList(room, hwndSystemListView)
+        Return New List(Of String)(CType(userList.ToArray(GetType(String)), String()))
     End Function
     Public Function GetRoomCaption(ByVal room As String) As String
         Dim caption As String = objSysList.GetItemText(CInt(FindRoomHandle(room)))
@@ -417,13 +415,13 @@ Public Class ChatRoomAutomator
         If mapRoomComponent.Count = 0 Then
             Return
         End If
-        mapRoomComponent.Add("", 32946)
-        mapRoomComponent.Add("", 32946)
-        mapRoomComponent.Add("", 32947)
-        mapRoomComponent.Add("", 32947)
-        mapRoomComponent.Add("", 32950)
-        mapRoomComponent.Add("", 32948)
-        mapRoomComponent.Add("", 32898)
+        mapRoomComponent.Add("", MessageIds.MessageIdChat)
+        mapRoomComponent.Add("", MessageIds.MessageIdChat)
+        mapRoomComponent.Add("", MessageIds.MessageIdRoom)
+        mapRoomComponent.Add("", MessageIds.MessageIdRoom)
+        mapRoomComponent.Add("", MessageIds.MessageIdTyping)
+        mapRoomComponent.Add("", MessageIds.MessageIdClick)
+        mapRoomComponent.Add("", MessageIds.MessageIdPaste)
     End Sub
     Public Function FindRoomHandle(ByVal room As String, Optional ByRef hwndSystemListView As Integer = 0) As Long
         If hwndSystemListView <> 0 Then
@@ -722,7 +720,7 @@ Public Class ChatRoomAutomator
 
         For ctr As Integer = 0 To count
             UpdateUserEntry(hwndSystemListView, ctr)
-            PostCommand(CInt(roomHwnd), 32898)
+            PostCommand(CInt(roomHwnd), MessageIds.MessageIdPaste)
         Next
     End Sub
     Private Sub ScanChildWindows(ByVal hwndParent As IntPtr, ByVal level As Long)
@@ -885,10 +883,8 @@ Public Class ChatRoomAutomator
         End If
     End Function
     Public Function ExtractCommand(ByVal userText As String) As String
-        Dim command As String = ""
         Dim parts() As String = Split(userText, "")
-        command = parts(0)
-        Return command
+        Return parts(0)
     End Function
     Public Sub SendUserMessage(ByVal text As String, ByVal username As String, Optional ByVal nickReplacement As String = "")
         Dim [handles](2) As Long
@@ -914,11 +910,11 @@ Public Class ChatRoomAutomator
             Next
         End If
         If sendAsUnicode Then
-            NativeWindowApi.SendMessageUnicode(New IntPtr(hwnd), 12UI, New IntPtr(256), New System.Text.StringBuilder(text))
+            NativeWindowApi.SendMessageUnicode(New IntPtr(hwnd), WM_SETTEXT, New IntPtr(256), New System.Text.StringBuilder(text))
         Else
             Select Case handleName
                 Case ""
-                    NativeWindowApi.SendMessageAnsi(New IntPtr(hwnd), 12UI, New IntPtr(256), New System.Text.StringBuilder(text))
+                    NativeWindowApi.SendMessageAnsi(New IntPtr(hwnd), WM_SETTEXT, New IntPtr(256), New System.Text.StringBuilder(text))
                 Case Else
                     SendMessageStringBuilder(New IntPtr(hwnd), WM_SETTEXT, 256, New System.Text.StringBuilder(text))
             End Select
@@ -941,11 +937,11 @@ Public Class ChatRoomAutomator
             prevUserCount = count
             userList = GetUserNames(room, hwndSystemListView)
             For Each it As String In userList
-                If Me.listLoggedVB2008Hwnds.Contains(it) = False Then
+                If Me.lastUserNames.Contains(it) = False Then
                     listResult.Add(it)
                 End If
             Next
-            Me.listLoggedVB2008Hwnds = userList
+            Me.lastUserNames = userList
         End If
         Return listResult
     End Function
@@ -1027,7 +1023,7 @@ Public Class ChatRoomAutomator
     End Sub
     Public Function ListChatRooms(Optional ByVal addPMWindows As Boolean = False) As ArrayList
         listRoom = New ArrayList
-        EnumWindows(AddressOf EnumerateProcess, 0)
+        EnumWindows(AddressOf EnumerateWindow, 0)
         Dim rootElement As AutomationElement = AutomationElement.RootElement
         Dim elements As AutomationElementCollection = rootElement.FindAll(TreeScope.Children, Condition.TrueCondition)
         For Each element As Object In elements
@@ -1062,7 +1058,7 @@ Public Class ChatRoomAutomator
         End If
         Return listRoom
     End Function
-    Private Function EnumerateProcess(ByVal hwnd As Integer, ByVal lParam As Integer) As Boolean
+    Private Function EnumerateWindow(ByVal hwnd As Integer, ByVal lParam As Integer) As Boolean
         Dim className As String = ""
         Dim length As Long
         className = Space(256)
@@ -1169,10 +1165,8 @@ Public Class ChatRoomAutomator
     End Function
     Public Function GetUserFlags(ByVal username As String, ByVal room As String) As Integer
         Dim userIndex As Integer
-        Dim flags As Integer
         userIndex = objSysList.FindItemIndex(CInt(roomSystemListViewHwnd), username)
-        flags = objSysList.GetSubItemCount(roomSystemListViewHwnd, userIndex)
-        Return flags
+        Return objSysList.GetSubItemCount(roomSystemListViewHwnd, userIndex)
     End Function
     Public Function IsUserPresent(ByVal username As String, ByVal syslistViewHwnd As Long) As Boolean
         Return objSysList.ContainsItem(CInt(syslistViewHwnd), username)
