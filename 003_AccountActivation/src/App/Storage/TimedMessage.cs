@@ -32,7 +32,7 @@ namespace App.Storage {
 			lblStatus.Text = message;
 		}
 
-		private void index_Load(object sender, EventArgs e) {
+		private void TimedMessage_Load(object sender, EventArgs e) {
 			if(closeCondition > 0) {
 				milliSecondCount = 0;
 				startTick = Environment.TickCount;
@@ -43,7 +43,7 @@ namespace App.Storage {
 			this.Visible = true;
 		}
 
-		private void index_Shown(object sender, EventArgs e) {
+		private void TimedMessage_Shown(object sender, EventArgs e) {
 			ShowInTaskbar = false;
 			TopMost = true;
 			this.BringToFront();
@@ -83,8 +83,8 @@ namespace App.Storage {
 			Margin = new Padding(3, 4, 3, 4);
 			this.Name = "TimedMessage";
 			this.Text = "";
-			Load += new EventHandler(index_Load);
-			Shown += new EventHandler(index_Shown);
+			Load += new EventHandler(TimedMessage_Load);
+			Shown += new EventHandler(TimedMessage_Shown);
 			this.ResumeLayout(false);
 		}
 	}
