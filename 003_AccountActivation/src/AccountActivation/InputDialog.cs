@@ -20,7 +20,7 @@ namespace AccountActivation
         {
             this.components = null;
             this.InitializeComponent();
-            Util.fml(this);
+            Util.SetDialogStyle(this);
             this.txtAnswer.Text = defaultInput;
             defaultAnswer = defaultInput;
             this.lblMessage.Text = message;

@@ -7,7 +7,7 @@ namespace Renvevik.Common
         /// <summary>
         /// Gives a form the fixed look of a dialog box.
         /// </summary>
-        public static void fml(Form form)
+        public static void SetDialogStyle(Form form)
         {
             form.FormBorderStyle = FormBorderStyle.FixedDialog;
             form.MaximizeBox = false;
