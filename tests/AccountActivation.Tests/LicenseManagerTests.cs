@@ -303,7 +303,7 @@ namespace AccountActivation.Tests
             Assert.Null(lm.ShowRegistrationDialog(parent));
             Assert.StartsWith("membership.login refused", said);
 
-            Ui.When("ActivationForm3", f => { Fill(f, "serialKey", "KEY-2"); said = Ui.Field<Label>(f, "lblMessage").Text; Ui.Click(f, "Cancel"); });
+            Ui.When("ActivationForm", f => { Fill(f, "serialKey", "KEY-2"); said = Ui.Field<Label>(f, "lblMessage").Text; Ui.Click(f, "Cancel"); });
             Assert.Null(lm.LoginUser(new User { username = "lan" }, "App"));
             Assert.StartsWith("license.activate refused", said);
 

@@ -147,16 +147,16 @@ namespace AccountActivation
     /// <summary>
     /// Activation of the application for a user with an order id and serial key, sent to the licence service.
     /// </summary>
-    public class ActivationForm3 : FieldForm
+    public class ActivationForm : FieldForm
     {
         private readonly User user;
         private readonly string applicationName;
         private readonly bool isPro;
 
-        public ActivationForm3()
+        public ActivationForm()
             : this(DialogService.CurrentUser, Application.ProductName, DialogService.IsProfessional(), StoredField(reg => reg.orderId), StoredField(reg => reg.serialKey)) { }
 
-        public ActivationForm3(User user, string applicationName, bool isPro, string orderId, string serialKey)
+        public ActivationForm(User user, string applicationName, bool isPro, string orderId, string serialKey)
             : base("Activate " + applicationName, new[] { "orderId", "serialKey" }, new[] { orderId, serialKey }, "Cancel", "OK")
         {
             this.user = user;

@@ -848,7 +848,7 @@ namespace Licensing
 
         public void ShowActivationForm()
         {
-            this.CenterAndShow(new ActivationForm3());
+            this.CenterAndShow(new ActivationForm());
 		}
 
         public void ShowUpdateForm(string currentName, string applicationDBName, bool silentMode, bool ignoreProCheck = false, string customMessage = "")

@@ -255,7 +255,7 @@ namespace App.Storage
         /// </summary>
         public static User ShowActivationDialog(User user, string applicationName, bool isPro, string orderId, string serialKey)
         {
-            using (ActivationForm3 form = new ActivationForm3(user, applicationName, isPro, orderId, serialKey))
+            using (ActivationForm form = new ActivationForm(user, applicationName, isPro, orderId, serialKey))
             {
                 form.StartPosition = FormStartPosition.CenterParent;
                 form.ShowDialog();
