@@ -148,8 +148,7 @@ namespace Licensing
                 }
                 return;
             }
-            bool flag = form.WindowState == System.Windows.Forms.FormWindowState.Normal;
-            if (flag)
+            if (form.WindowState == System.Windows.Forms.FormWindowState.Normal)
             {
                 notifyIcon.Visible = false;
             }
@@ -410,8 +409,7 @@ namespace Licensing
 			Color color = defaultColor;
             ColorDialog colorDialog = new ColorDialog();
 			colorDialog.AllowFullOpen = false;
-            bool flag = (colorDialog.ShowDialog() == System.Windows.Forms.DialogResult.OK);
-            if (flag)
+            if (colorDialog.ShowDialog() == System.Windows.Forms.DialogResult.OK)
             {
                 color = colorDialog.Color;
             }
@@ -426,8 +424,7 @@ namespace Licensing
 
 		public bool AskYesNo(string message, string title)
         {
-            bool flag = (System.Windows.Forms.MessageBox.Show(message, title, MessageBoxButtons.YesNo) == System.Windows.Forms.DialogResult.Yes);
-            if (flag)
+            if (System.Windows.Forms.MessageBox.Show(message, title, MessageBoxButtons.YesNo) == System.Windows.Forms.DialogResult.Yes)
             {
                 return true;
             }
@@ -436,9 +433,8 @@ namespace Licensing
 
 		public void WaitSeconds(int numSeconds)
 		{
-			DateTime utcNow = DateTime.UtcNow;
-            DateTime now = utcNow.AddSeconds((double)numSeconds);
-            while (DateTime.UtcNow < now)
+			DateTime end = DateTime.UtcNow.AddSeconds(numSeconds);
+            while (DateTime.UtcNow < end)
             {
                 Windows.Application.DoEvents();
             }
@@ -535,10 +531,9 @@ namespace Licensing
 		private string[] SelectFiles(string defaultExtension, string filter, bool multiSelect)
         {
             OpenFileDialog openFileDialog = new OpenFileDialog();
-            OpenFileDialog openFileDialog2 = openFileDialog;
-            openFileDialog2.DefaultExt = defaultExtension;
-            openFileDialog2.Filter = filter;
-            openFileDialog2.Multiselect = multiSelect;
+            openFileDialog.DefaultExt = defaultExtension;
+            openFileDialog.Filter = filter;
+            openFileDialog.Multiselect = multiSelect;
             if (openFileDialog.ShowDialog() != System.Windows.Forms.DialogResult.OK)
             {
                 if (multiSelect)
@@ -1270,8 +1265,7 @@ namespace Licensing
         {
             string filename = Windows.Application.ExecutablePath;
             FileInfo fileInfo = new FileInfo(filename);
-            long length = fileInfo.Length;
-            return length;
+            return fileInfo.Length;
         }
 
 		/// <summary>
