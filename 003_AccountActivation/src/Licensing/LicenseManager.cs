@@ -572,12 +572,12 @@ namespace Licensing
 		
 		public T[] GetListItems<T>(Windows.ListBox list)
 		{
-			List<T> list2 = new List<T>();
+			List<T> items = new List<T>();
 			foreach (T item in list.Items)
 			{
-				list2.Add(item);
+				items.Add(item);
 			}
-			return list2.ToArray();
+			return items.ToArray();
 		}
 
 		public T[] GetCheckedRows<T>(Windows.DataGridView grid)
@@ -632,12 +632,12 @@ namespace Licensing
 
 		public T[] GetAllListItems<T>(Windows.ListBox list)
 		{
-			List<T> list2 = new List<T>();
+			List<T> items = new List<T>();
 			foreach (T selectedItem in list.SelectedItems)
 			{
-				list2.Add(selectedItem);
+				items.Add(selectedItem);
 			}
-			return list2.ToArray();
+			return items.ToArray();
 		}
 
 		public T GetSelectedComboItem<T>(Windows.ComboBox ddl)
@@ -965,22 +965,22 @@ namespace Licensing
             FieldInfo fieldInfo;
             Type formType = form.GetType();
 
-            string[] oFieldNames = GetPropertyEntries(obj);
-            string[] strArray_;
+            string[] entries = GetPropertyEntries(obj);
+            string[] parts;
             string propertyName = "";
 
-            foreach (string rawField in oFieldNames)
+            foreach (string rawField in entries)
             {
-                strArray_ = Regex.Split(rawField, "");
+                parts = Regex.Split(rawField, "");
                 try
                 {
                     propertyName = "";
 
-                    fieldInfo = formType.GetField("" + strArray_[0], BindingFlags.IgnoreCase | BindingFlags.Instance | BindingFlags.Public | BindingFlags.NonPublic);
+                    fieldInfo = formType.GetField("" + parts[0], BindingFlags.IgnoreCase | BindingFlags.Instance | BindingFlags.Public | BindingFlags.NonPublic);
                     if (fieldInfo == null)
                     {
                         propertyName = "";
-                        fieldInfo = formType.GetField("" + strArray_[0], BindingFlags.IgnoreCase | BindingFlags.Instance | BindingFlags.Public | BindingFlags.NonPublic);
+                        fieldInfo = formType.GetField("" + parts[0], BindingFlags.IgnoreCase | BindingFlags.Instance | BindingFlags.Public | BindingFlags.NonPublic);
                     }
                     if (fieldInfo == null)
                     {
@@ -989,12 +989,12 @@ namespace Licensing
 
                     if (getData == false)
                     {
-                        Reflection.SetProperty(fieldInfo.GetValue(form), propertyName, strArray_[2]);
+                        Reflection.SetProperty(fieldInfo.GetValue(form), propertyName, parts[2]);
                     }
                     else
                     {
                         var controlValue = Reflection.GetProperty(fieldInfo.GetValue(form), propertyName);
-                        Reflection.SetProperty(obj, strArray_[3], controlValue);
+                        Reflection.SetProperty(obj, parts[3], controlValue);
                     }
                 }
                 catch (Exception)
@@ -1017,14 +1017,14 @@ namespace Licensing
 
 		public int FindItemIndex<T>(T[] items, string propertyName, object value)
         {
-            int num = 0;
+            int index = 0;
             foreach (T item in items)
             {
                 if (Reflection.GetProperty(item, propertyName).Equals(value))
                 {
-                    return num;
+                    return index;
                 }
-                num++;
+                index++;
             }
             return -1;
 		}
@@ -1070,7 +1070,7 @@ namespace Licensing
         {
             List<String> list = new List<String>();
             list.AddRange(columnNames);
-            int num = 0;
+            int sizeIndex = 0;
             for (int i = 0; i < grid.Columns.Count; i++)
             {
                 if (columnNames.Length != 0 && i < columnNames.Length && string.IsNullOrWhiteSpace(columnNames[i]))
@@ -1081,19 +1081,19 @@ namespace Licensing
                 {
                     grid.Columns[i].Visible = true;
                     grid.Columns[i].HeaderText = Utilities.GetLabel(grid.Columns[i].Name);
-                    if (columnSizes != null && columnSizes.Length > num)
+                    if (columnSizes != null && columnSizes.Length > sizeIndex)
                     {
-                        int k = columnSizes[num];
-                        if (k == 0)
+                        int size = columnSizes[sizeIndex];
+                        if (size == 0)
                         {
                             grid.Columns[i].AutoSizeMode = DataGridViewAutoSizeColumnMode.Fill;
                         }
                         else
                         {
-                            grid.Columns[i].Width = k;
+                            grid.Columns[i].Width = size;
                         }
                     }
-                    num++;
+                    sizeIndex++;
                 }
                 else
                 {
