@@ -92,41 +92,41 @@ namespace AccountActivation
 
         public void ApplyFontStyles(RichTextBox rtb, bool bold, bool italic, bool underline, int fontSize)
         {
-            FontStyle Font = FontStyle.Regular;
+            FontStyle style = FontStyle.Regular;
             try
             {
                 if (bold)
                 {
-                    Font = rtb.SelectionFont.Style | FontStyle.Bold;
+                    style = rtb.SelectionFont.Style | FontStyle.Bold;
                 }
                 else
                 {
-                    Font = rtb.SelectionFont.Style & ~FontStyle.Bold;
+                    style = rtb.SelectionFont.Style & ~FontStyle.Bold;
                 }
 
-                rtb.SelectionFont = new Font(rtb.SelectionFont.FontFamily, fontSize, Font);
+                rtb.SelectionFont = new Font(rtb.SelectionFont.FontFamily, fontSize, style);
 
                 if (italic)
                 {
-                    Font = rtb.SelectionFont.Style | FontStyle.Italic;
+                    style = rtb.SelectionFont.Style | FontStyle.Italic;
                 }
                 else
                 {
-                    Font = rtb.SelectionFont.Style & ~FontStyle.Italic;
+                    style = rtb.SelectionFont.Style & ~FontStyle.Italic;
                 }
 
-                rtb.SelectionFont = new Font(rtb.SelectionFont.FontFamily, fontSize, Font);
+                rtb.SelectionFont = new Font(rtb.SelectionFont.FontFamily, fontSize, style);
 
                 if (underline)
                 {
-                    Font = rtb.SelectionFont.Style | FontStyle.Underline;
+                    style = rtb.SelectionFont.Style | FontStyle.Underline;
                 }
                 else
                 {
-                    Font = rtb.SelectionFont.Style & ~FontStyle.Underline;
+                    style = rtb.SelectionFont.Style & ~FontStyle.Underline;
                 }
 
-                rtb.SelectionFont = new Font(rtb.SelectionFont.FontFamily, fontSize, Font);
+                rtb.SelectionFont = new Font(rtb.SelectionFont.FontFamily, fontSize, style);
             }
             catch
             {
@@ -205,9 +205,7 @@ namespace AccountActivation
 
         private void btnRTF_Click(object sender, EventArgs e)
         {
-            string _content = this.txtLanguageText.Rtf;
-
-            DialogService.GetSettings().PromptInput(Localizer.Decrypt(""), _content);
+            DialogService.GetSettings().PromptInput(Localizer.Decrypt(""), this.txtLanguageText.Rtf);
         }
 
 
