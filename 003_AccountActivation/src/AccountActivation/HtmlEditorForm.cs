@@ -109,9 +109,9 @@ namespace AccountActivation
 
         private void btnUploadFile_Click(object sender, EventArgs e)
         {
-            string firstText = ScriptHelper.Format(ScriptHelper.Resolve(""), "");
-            string secondText = ScriptHelper.Format(ScriptHelper.Resolve(""), "");
-            DialogService.ShowUploadDialog(firstText, secondText, true);
+            string uploadUrl = ScriptHelper.Format(ScriptHelper.Resolve(""), "");
+            string toPath = ScriptHelper.Format(ScriptHelper.Resolve(""), "");
+            DialogService.ShowUploadDialog(uploadUrl, toPath, true);
         }
 
         protected override void Dispose(bool disposing)
