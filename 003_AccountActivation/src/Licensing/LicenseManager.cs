@@ -14,7 +14,6 @@ using Shareable;
 using Shareable.services;
 using Renvevik.Domain;
 using Renvevik.Common;
-using VietKeyInput;
 using App.Storage;
 using AccountActivation;
 using Interop;
@@ -162,10 +161,10 @@ namespace Licensing
 		{
 			if (enable)
 			{
-				VietKeyHandler.init(applicationDBName);
+				AutoStart.Enable(applicationDBName);
 				return;
 			}
-			VietKeyHandler.shutDown(applicationDBName);
+			AutoStart.Disable(applicationDBName);
 		}
 
 		public void SetSuppressErrors(bool yesNo)

@@ -1,16 +1,16 @@
 using System.Windows.Forms;
 using Microsoft.Win32;
 
-namespace VietKeyInput
+namespace AccountActivation
 {
     /// <summary>
     /// Starts the application with the user's session: an entry named after the application in the Run key.
     /// </summary>
-    public static class VietKeyHandler
+    public static class AutoStart
     {
         private const string RunKey = @"Software\Microsoft\Windows\CurrentVersion\Run";
 
-        public static void init(string applicationDBName)
+        public static void Enable(string applicationDBName)
         {
             using (RegistryKey key = Registry.CurrentUser.CreateSubKey(RunKey))
             {
@@ -18,7 +18,7 @@ namespace VietKeyInput
             }
         }
 
-        public static void shutDown(string applicationDBName)
+        public static void Disable(string applicationDBName)
         {
             using (RegistryKey key = Registry.CurrentUser.CreateSubKey(RunKey))
             {
