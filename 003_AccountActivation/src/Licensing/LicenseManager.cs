@@ -14,7 +14,6 @@ using Shareable;
 using Shareable.services;
 using Renvevik.Domain;
 using Renvevik.Common;
-using VietKeyInput;
 using App.Storage;
 using AccountActivation;
 using Interop;
@@ -148,8 +147,7 @@ namespace Licensing
                 }
                 return;
             }
-            bool flag = form.WindowState == System.Windows.Forms.FormWindowState.Normal;
-            if (flag)
+            if (form.WindowState == System.Windows.Forms.FormWindowState.Normal)
             {
                 notifyIcon.Visible = false;
             }
@@ -163,10 +161,10 @@ namespace Licensing
 		{
 			if (enable)
 			{
-				VietKeyHandler.init(applicationDBName);
+				AutoStart.Enable(applicationDBName);
 				return;
 			}
-			VietKeyHandler.shutDown(applicationDBName);
+			AutoStart.Disable(applicationDBName);
 		}
 
 		public void SetSuppressErrors(bool yesNo)
@@ -410,8 +408,7 @@ namespace Licensing
 			Color color = defaultColor;
             ColorDialog colorDialog = new ColorDialog();
 			colorDialog.AllowFullOpen = false;
-            bool flag = (colorDialog.ShowDialog() == System.Windows.Forms.DialogResult.OK);
-            if (flag)
+            if (colorDialog.ShowDialog() == System.Windows.Forms.DialogResult.OK)
             {
                 color = colorDialog.Color;
             }
@@ -426,8 +423,7 @@ namespace Licensing
 
 		public bool AskYesNo(string message, string title)
         {
-            bool flag = (System.Windows.Forms.MessageBox.Show(message, title, MessageBoxButtons.YesNo) == System.Windows.Forms.DialogResult.Yes);
-            if (flag)
+            if (System.Windows.Forms.MessageBox.Show(message, title, MessageBoxButtons.YesNo) == System.Windows.Forms.DialogResult.Yes)
             {
                 return true;
             }
@@ -436,9 +432,8 @@ namespace Licensing
 
 		public void WaitSeconds(int numSeconds)
 		{
-			DateTime utcNow = DateTime.UtcNow;
-            DateTime now = utcNow.AddSeconds((double)numSeconds);
-            while (DateTime.UtcNow < now)
+			DateTime end = DateTime.UtcNow.AddSeconds(numSeconds);
+            while (DateTime.UtcNow < end)
             {
                 Windows.Application.DoEvents();
             }
@@ -535,10 +530,9 @@ namespace Licensing
 		private string[] SelectFiles(string defaultExtension, string filter, bool multiSelect)
         {
             OpenFileDialog openFileDialog = new OpenFileDialog();
-            OpenFileDialog openFileDialog2 = openFileDialog;
-            openFileDialog2.DefaultExt = defaultExtension;
-            openFileDialog2.Filter = filter;
-            openFileDialog2.Multiselect = multiSelect;
+            openFileDialog.DefaultExt = defaultExtension;
+            openFileDialog.Filter = filter;
+            openFileDialog.Multiselect = multiSelect;
             if (openFileDialog.ShowDialog() != System.Windows.Forms.DialogResult.OK)
             {
                 if (multiSelect)
@@ -577,12 +571,12 @@ namespace Licensing
 		
 		public T[] GetListItems<T>(Windows.ListBox list)
 		{
-			List<T> list2 = new List<T>();
+			List<T> items = new List<T>();
 			foreach (T item in list.Items)
 			{
-				list2.Add(item);
+				items.Add(item);
 			}
-			return list2.ToArray();
+			return items.ToArray();
 		}
 
 		public T[] GetCheckedRows<T>(Windows.DataGridView grid)
@@ -637,12 +631,12 @@ namespace Licensing
 
 		public T[] GetAllListItems<T>(Windows.ListBox list)
 		{
-			List<T> list2 = new List<T>();
+			List<T> items = new List<T>();
 			foreach (T selectedItem in list.SelectedItems)
 			{
-				list2.Add(selectedItem);
+				items.Add(selectedItem);
 			}
-			return list2.ToArray();
+			return items.ToArray();
 		}
 
 		public T GetSelectedComboItem<T>(Windows.ComboBox ddl)
@@ -848,7 +842,7 @@ namespace Licensing
 
         public void ShowActivationForm()
         {
-            this.CenterAndShow(new ActivationForm3());
+            this.CenterAndShow(new ActivationForm());
 		}
 
         public void ShowUpdateForm(string currentName, string applicationDBName, bool silentMode, bool ignoreProCheck = false, string customMessage = "")
@@ -970,22 +964,22 @@ namespace Licensing
             FieldInfo fieldInfo;
             Type formType = form.GetType();
 
-            string[] oFieldNames = GetPropertyEntries(obj);
-            string[] strArray_;
+            string[] entries = GetPropertyEntries(obj);
+            string[] parts;
             string propertyName = "";
 
-            foreach (string rawField in oFieldNames)
+            foreach (string rawField in entries)
             {
-                strArray_ = Regex.Split(rawField, "");
+                parts = Regex.Split(rawField, "");
                 try
                 {
                     propertyName = "";
 
-                    fieldInfo = formType.GetField("" + strArray_[0], BindingFlags.IgnoreCase | BindingFlags.Instance | BindingFlags.Public | BindingFlags.NonPublic);
+                    fieldInfo = formType.GetField("" + parts[0], BindingFlags.IgnoreCase | BindingFlags.Instance | BindingFlags.Public | BindingFlags.NonPublic);
                     if (fieldInfo == null)
                     {
                         propertyName = "";
-                        fieldInfo = formType.GetField("" + strArray_[0], BindingFlags.IgnoreCase | BindingFlags.Instance | BindingFlags.Public | BindingFlags.NonPublic);
+                        fieldInfo = formType.GetField("" + parts[0], BindingFlags.IgnoreCase | BindingFlags.Instance | BindingFlags.Public | BindingFlags.NonPublic);
                     }
                     if (fieldInfo == null)
                     {
@@ -994,12 +988,12 @@ namespace Licensing
 
                     if (getData == false)
                     {
-                        Reflection.SetProperty(fieldInfo.GetValue(form), propertyName, strArray_[2]);
+                        Reflection.SetProperty(fieldInfo.GetValue(form), propertyName, parts[2]);
                     }
                     else
                     {
                         var controlValue = Reflection.GetProperty(fieldInfo.GetValue(form), propertyName);
-                        Reflection.SetProperty(obj, strArray_[3], controlValue);
+                        Reflection.SetProperty(obj, parts[3], controlValue);
                     }
                 }
                 catch (Exception)
@@ -1022,14 +1016,14 @@ namespace Licensing
 
 		public int FindItemIndex<T>(T[] items, string propertyName, object value)
         {
-            int num = 0;
+            int index = 0;
             foreach (T item in items)
             {
                 if (Reflection.GetProperty(item, propertyName).Equals(value))
                 {
-                    return num;
+                    return index;
                 }
-                num++;
+                index++;
             }
             return -1;
 		}
@@ -1075,7 +1069,7 @@ namespace Licensing
         {
             List<String> list = new List<String>();
             list.AddRange(columnNames);
-            int num = 0;
+            int sizeIndex = 0;
             for (int i = 0; i < grid.Columns.Count; i++)
             {
                 if (columnNames.Length != 0 && i < columnNames.Length && string.IsNullOrWhiteSpace(columnNames[i]))
@@ -1086,19 +1080,19 @@ namespace Licensing
                 {
                     grid.Columns[i].Visible = true;
                     grid.Columns[i].HeaderText = Utilities.GetLabel(grid.Columns[i].Name);
-                    if (columnSizes != null && columnSizes.Length > num)
+                    if (columnSizes != null && columnSizes.Length > sizeIndex)
                     {
-                        int k = columnSizes[num];
-                        if (k == 0)
+                        int size = columnSizes[sizeIndex];
+                        if (size == 0)
                         {
                             grid.Columns[i].AutoSizeMode = DataGridViewAutoSizeColumnMode.Fill;
                         }
                         else
                         {
-                            grid.Columns[i].Width = k;
+                            grid.Columns[i].Width = size;
                         }
                     }
-                    num++;
+                    sizeIndex++;
                 }
                 else
                 {
@@ -1270,8 +1264,7 @@ namespace Licensing
         {
             string filename = Windows.Application.ExecutablePath;
             FileInfo fileInfo = new FileInfo(filename);
-            long length = fileInfo.Length;
-            return length;
+            return fileInfo.Length;
         }
 
 		/// <summary>
