@@ -4,7 +4,6 @@ using System.Windows.Forms;
 
 namespace App.Storage {
 	class TimedMessage : Form {
-		int milliSecondCount;
 		int startTick;
 		int closeCondition;
 		Label lblStatus;
@@ -19,8 +18,7 @@ namespace App.Storage {
 		}
 
 		private void HandleTimerTick(object sender, EventArgs e) {
-			milliSecondCount = Environment.TickCount - startTick;
-			if(milliSecondCount >= closeCondition) {
+			if(Environment.TickCount - startTick >= closeCondition) {
 				this.Close();
 			}
 		}
@@ -34,7 +32,6 @@ namespace App.Storage {
 
 		private void TimedMessage_Load(object sender, EventArgs e) {
 			if(closeCondition > 0) {
-				milliSecondCount = 0;
 				startTick = Environment.TickCount;
 				timer.Interval = 10;
 				timer.Enabled = true;
