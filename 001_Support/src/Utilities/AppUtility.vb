@@ -88,9 +88,8 @@ Public Class AppUtility
     ''' <param name="max">Max range.</param>
     ''' <returns>Integer value.</returns>
     Public Shared Function RandomInt(ByVal min As Integer, ByVal max As Integer) As Integer
-        Static ra As Random
+        Static ra As New Random
 
-        If ra Is Nothing Then ra = New Random
         Return ra.Next(min, max)
     End Function
 
